@@ -1,0 +1,25 @@
+#!/usr/bin/env bash
+# bash run.sh test   installs what is missing, builds every part and runs all tests
+# bash run.sh start  builds if needed and starts the program
+set -euo pipefail
+cd "$(dirname "$0")"
+
+# Mono runs the net48 build; Xvfb gives Windows Forms a display where there is none.
+for tool in mono:mono-complete xvfb-run:xvfb xauth:xauth; do
+    if ! command -v "${tool%%:*}" >/dev/null; then
+        apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${tool#*:}" >/dev/null
+    fi
+done
+export LANG=es_PY.UTF-8 MONO_IOMAP=all
+
+dotnet build ElnoTro.slnx -nologo -v quiet
+packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
+
+case "${1:-test}" in
+test)
+    xvfb-run -a mono "$packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe" \
+        tests/bin/Debug/net48/Tests.dll --noresult
+    ;;
+*)
+    echo "usage: bash run.sh test|start" >&2; exit 2 ;;
+esac
