@@ -66,9 +66,8 @@ Public Class ABD
         For Each Nodo As Xml.XmlNode In reg("configuration")("Usuario")
             If Nodo.Name = "add" Then
                 If Nodo.Attributes.GetNamedItem("key").Value = "Total" Then
-                    ' actual starts at 0 for each ABD object and is never read from the file, so
-                    ' Total is overwritten with this object's own count of openings.
-                    actual = actual + 1
+                    ' Continues from the count stored in the file, as BD.ABD does.
+                    actual = Nodo.Attributes.GetNamedItem("value").Value + 1
                     Nodo.Attributes.GetNamedItem("value").Value = actual.ToString
                 End If
             End If

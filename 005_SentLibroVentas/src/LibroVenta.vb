@@ -1143,6 +1143,7 @@ Public Class LibroVenta
                 myTrans.Commit()
             Else
                 myTrans.Rollback("LibroVentasInsertarMIVA")
+                pp(0) = -1 : pp(1) = -1 : Return pp
             End If
 
         Catch ex As Exception
@@ -1161,6 +1162,7 @@ Public Class LibroVenta
             End Try
 
             MsgBox(ex.Message)
+            Return pp
 
         Finally
             ' cierra la conexión, se ejecute o no un catch
@@ -1211,6 +1213,7 @@ Public Class LibroVenta
 
             myTrans = cnn.BeginTransaction(IsolationLevel.ReadCommitted, "LibroVentasModificarMIVA")
 
+            cmd = cnn.CreateCommand()
             cmd.Connection = cnn
             cmd.Transaction = myTrans
 
@@ -1272,6 +1275,7 @@ Public Class LibroVenta
                 myTrans.Commit()
             Else
                 myTrans.Rollback("LibroVentasModificarMIVA")
+                Return False
             End If
 
         Catch ex As Exception

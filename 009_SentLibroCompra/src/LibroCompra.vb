@@ -205,6 +205,7 @@ Public Class LibroCompra
                 myTrans.Commit()
             Else
                 myTrans.Rollback("LibroComprasInsertarMIVA")
+                vResultadoActual(0) = -1 : vResultadoActual(1) = -1 : Return vResultadoActual
             End If
 
            
