@@ -20,6 +20,17 @@ test)
     xvfb-run -a mono "$packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe" \
         tests/bin/Debug/net48/Tests.dll --noresult
     ;;
+start)
+    # The SQL Server stand-in on the port that 002_ElnoTro/src/Total.xml names; its catalogs live
+    # in datos/ and are made from BaseDatos/ on the first run.
+    mkdir -p datos
+    dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll 14330 datos BaseDatos &
+    servidor=$!
+    trap 'kill $servidor 2>/dev/null' EXIT
+    until (exec 3<>/dev/tcp/127.0.0.1/14330) 2>/dev/null; do kill -0 $servidor; sleep 0.2; done
+    programa=002_ElnoTro/src/bin/Debug/net48/ElnoTro.exe
+    if [ -n "${DISPLAY:-}" ]; then mono "$programa"; else xvfb-run -a mono "$programa"; fi
+    ;;
 *)
     echo "usage: bash run.sh test|start" >&2; exit 2 ;;
 esac

@@ -524,7 +524,7 @@ Friend Class Buscar
         For Each nodos In doc("configuration")("Usuario").ChildNodes
             If nodos.Name = "add" Then
 
-                If nodos.Attributes.GetNamedItem("key").Value = "BuscarEstado" Then
+                If nodos.Attributes.GetNamedItem("key").Value = "Buscar" Then
                     If Me.WindowState = FormWindowState.Maximized Then nodos.Attributes.GetNamedItem("value").Value = "1" Else nodos.Attributes.GetNamedItem("value").Value = "0"
                 End If
 

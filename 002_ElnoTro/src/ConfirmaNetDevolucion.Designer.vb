@@ -1,6 +1,7 @@
 Partial Class ConfirmaNetDevolucion
     Inherits System.Windows.Forms.Form
 
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
             If Not (components Is Nothing) Then
@@ -48,6 +49,9 @@ Partial Class ConfirmaNetDevolucion
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents btnNotaCredito As System.Windows.Forms.Button
     Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdRevertir As System.Windows.Forms.Button
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
 
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(ConfirmaNetDevolucion))
@@ -87,6 +91,8 @@ Partial Class ConfirmaNetDevolucion
         Me.Button1 = New System.Windows.Forms.Button
         Me.btnNotaCredito = New System.Windows.Forms.Button
         Me.CheckBox1 = New System.Windows.Forms.CheckBox
+        Me.Label13 = New System.Windows.Forms.Label
+        Me.Label14 = New System.Windows.Forms.Label
         Me.GroupBox1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -496,12 +502,36 @@ Partial Class ConfirmaNetDevolucion
         Me.CheckBox1.TabIndex = 501
         Me.CheckBox1.Text = "No Generar"
         '
+        'Label14
+        '
+        Me.Label14.BackColor = System.Drawing.Color.Transparent
+        Me.Label14.Enabled = False
+        Me.Label14.Location = New System.Drawing.Point(432, 120)
+        Me.Label14.Name = "Label14"
+        Me.Label14.Size = New System.Drawing.Size(256, 20)
+        Me.Label14.TabIndex = 502
+        Me.Label14.Text = "Label14"
+        Me.Label14.Visible = False
+        '
+        'Label13
+        '
+        Me.Label13.BackColor = System.Drawing.Color.Transparent
+        Me.Label13.Enabled = False
+        Me.Label13.Location = New System.Drawing.Point(432, 144)
+        Me.Label13.Name = "Label13"
+        Me.Label13.Size = New System.Drawing.Size(256, 20)
+        Me.Label13.TabIndex = 503
+        Me.Label13.Text = "Label13"
+        Me.Label13.Visible = False
+        '
         'ConfirmaNetDevolucion
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(698, 472)
         Me.Controls.Add(Me.WinPopup1)
         Me.Controls.Add(Me.CheckBox1)
+        Me.Controls.Add(Me.Label13)
+        Me.Controls.Add(Me.Label14)
         Me.Controls.Add(Me.btnNotaCredito)
         Me.Controls.Add(Me.Button1)
         Me.Controls.Add(Me.TextBox3)

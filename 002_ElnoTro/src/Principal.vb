@@ -93,7 +93,7 @@ Module Principal
     Public StringCadena As String = ",.-;:_´ç¨Ç`+^*¡ºª!·$%&/()=?¿¡\|@#~€¬[]{}<>abcdefghijklmnñopqrstuvwxyzABCDEFGHIJKLMNÑOPQRSTUVWXYZáéíóúÁÉÍÓÚ@0123456789*" & Chr(8) & Chr(13) & " "
     Public Sub main()
         Dim ACCESO As New Acceso
-        Dim confirma As New ConfirmaNet
+        Dim confirma As New ConfirmaNetDevolucion
 
         ' The login runs modally and must finish first, because the settings query below is keyed
         ' on EmpCodigo.

@@ -686,8 +686,8 @@ Public Class XMVentasNet
         Principal.dsImportar = New DataSet()
         Principal.dsImportar.ReadXml(Archivo)
 
-        Dim Tsuc, fechadesde, fechahasta, fecmov As String
-        Dim f As New ConfirmaNet
+        Dim Tsuc, fechadesde, fechahasta As String
+        Dim f As New ConfirmaNetDevolucion
         f.ShowDialog()
 
         Dim sentLibroVenta As SentLibroVentas.LibroVenta
