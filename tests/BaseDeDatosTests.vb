@@ -27,6 +27,19 @@ Public Class BaseDeDatosTests
     End Sub
 
     <Test>
+    Public Sub AbrirVentasConectaConTotalXmlYSigueLaCuenta()
+        Dim Antes As Long = Total()
+        Dim Cnn As SqlConnection = New BD_Ventas.ABD().Abrir()
+        Try
+            Assert.AreEqual(ConnectionState.Open, Cnn.State)
+            Assert.AreEqual("CONTA49", Cnn.Database)
+            Assert.AreEqual(Antes + 1, Total())
+        Finally
+            Cnn.Close()
+        End Try
+    End Sub
+
+    <Test>
     Public Sub CodigoExistenteDaSuCodigoYSuDescripcion()
         BaseDeDatos.Ejecutar("INSERT INTO CENTROCOSTO (CODCENTRO, CODEMPRESA, NUMCENTRO, DESCENTRO, PRIORIDAD) VALUES (@p0, @p1, @p2, @p3, @p4)",
                              71, 1, "CC71", "Centro de prueba", 0)

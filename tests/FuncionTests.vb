@@ -1,7 +1,8 @@
 Imports NUnit.Framework
 
 ''' <summary>
-''' Funcion.Funcion jobs that need no database: colours, dates, the MagicIVA table.
+''' Funcion.Funcion jobs that need no database: colours, dates, the MagicIVA table; and the rounding
+''' of the two ledgers.
 ''' </summary>
 <TestFixture>
 Public Class FuncionTests
@@ -38,5 +39,13 @@ Public Class FuncionTests
         Tabla.Rows.Add(1, "10", "IVA 10", 100D, 10D, 1L, 2L)
         Assert.AreSame(Tabla, Fn.MakeTableMIVA(Tabla))
         Assert.AreEqual(1, Tabla.Rows.Count)
+    End Sub
+
+    <Test>
+    Public Sub AjusteRedondeaLaMitadHaciaArriba()
+        ' Math.Round alone gives 2 for 2.5 (to even); both ledgers nudge an exact half up first.
+        Assert.AreEqual(3D, New SentLibroVentas.LibroVenta().Ajuste(2.5D, 0))
+        Assert.AreEqual(3D, New SentLibroCompra.LibroCompra().Ajuste(2.5D, 0))
+        Assert.AreEqual(1.23D, New SentLibroVentas.LibroVenta().Ajuste(1.234D, 2))
     End Sub
 End Class
