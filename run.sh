@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # bash run.sh test   installs what is missing, builds every part and runs all tests
-# bash run.sh start  builds if needed and starts the program
+# bash run.sh start  builds if needed and starts the program; "start ejemplo" with sample rows
 set -euo pipefail
 cd "$(dirname "$0")"
 
@@ -22,9 +22,18 @@ test)
     ;;
 start)
     # The SQL Server stand-in on the port that 002_ElnoTro/src/Total.xml names; its catalogs live
-    # in datos/ and are made from BaseDatos/ on the first run.
-    mkdir -p datos
-    dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll 14330 datos BaseDatos &
+    # in datos/ and are made from BaseDatos/ on the first run. "start ejemplo" keeps them in
+    # datos-ejemplo/ instead, made with the sample rows of BaseDatos/ejemplo/ as well.
+    datos=datos esquema=BaseDatos
+    if [ "${2:-}" = ejemplo ]; then
+        datos=datos-ejemplo esquema=datos-ejemplo/BaseDatos
+        mkdir -p $esquema
+        for catalogo in CONTA49 TELVEZA; do
+            cat BaseDatos/$catalogo.sql BaseDatos/ejemplo/$catalogo.sql > $esquema/$catalogo.sql
+        done
+    fi
+    mkdir -p $datos
+    dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll 14330 $datos $esquema &
     servidor=$!
     trap 'kill $servidor 2>/dev/null' EXIT
     until (exec 3<>/dev/tcp/127.0.0.1/14330) 2>/dev/null; do kill -0 $servidor; sleep 0.2; done

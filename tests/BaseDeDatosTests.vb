@@ -67,10 +67,10 @@ Public Class BaseDeDatosTests
     Public Sub InsercionDeUnaTransaccionRevertidaNoQueda()
         ' Funcion.Insertar runs its text inside the transaction "InsertarGlobal", and rolls it back by
         ' name when a statement fails: here the second one repeats the first one's key.
-        Assert.IsFalse(Fn.Insertar("INSERT INTO CENTROCOSTO (CODCENTRO, CODEMPRESA) VALUES (81, 1) " &
-                                   "INSERT INTO CENTROCOSTO (CODCENTRO, CODEMPRESA) VALUES (81, 1)"))
+        Assert.IsFalse(Fn.Insertar("INSERT INTO CENTROCOSTO (CODCENTRO, CODEMPRESA, NUMCENTRO, DESCENTRO) VALUES (81, 1, 'CC81', 'Centro 81') " &
+                                   "INSERT INTO CENTROCOSTO (CODCENTRO, CODEMPRESA, NUMCENTRO, DESCENTRO) VALUES (81, 1, 'CC81', 'Centro 81')"))
         Assert.AreEqual(0, BaseDeDatos.Ejecutar("SELECT COUNT(*) FROM CENTROCOSTO WHERE CODCENTRO = @p0", 81))
-        Assert.IsTrue(Fn.Insertar("INSERT INTO CENTROCOSTO (CODCENTRO, CODEMPRESA) VALUES (81, 1)"))
+        Assert.IsTrue(Fn.Insertar("INSERT INTO CENTROCOSTO (CODCENTRO, CODEMPRESA, NUMCENTRO, DESCENTRO) VALUES (81, 1, 'CC81', 'Centro 81')"))
         Assert.AreEqual(1, BaseDeDatos.Ejecutar("SELECT COUNT(*) FROM CENTROCOSTO WHERE CODCENTRO = @p0", 81))
     End Sub
 End Class
