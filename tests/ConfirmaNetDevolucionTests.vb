@@ -25,19 +25,22 @@ Public Class ConfirmaNetDevolucionTests
         Ejecutar("INSERT INTO TIPOCOMPROBANTE (CODCOMPROBANTE, CODEMPRESA, NUMTIPOCOMPRO, DESCOMPROBANTE) VALUES (4, 1, '30', 'Nota de credito'), (82, 1, '16', 'Nota de credito mayorista')")
         Ejecutar("INSERT INTO PROVEEDOR (CODPROVEEDOR, CODEMPRESA, NUMPROVEEDOR, NUMCEDULA, RUC) VALUES (9801, 1, 'C9801 NC', '9801000', '8009801-1'), (9802, 1, 'C9802 NC', '9802000', '8009802-2')")
         Ejecutar("INSERT INTO SUCURSAL (CODSUCURSAL, CODEMPRESA, NUMSUCURSAL, DESSUCURSAL) VALUES (9800, 98, '98', 'Sucursal 98')")
-        ' Stores' catalog: customers 9801-9804 and their credit notes.
+        ' Stores' catalog: customers 9801-9804 and 9805, which has no RUC, and their credit notes.
         Ejecutar("INSERT INTO TELVEZA.dbo.SUCURSAL (CODSUCURSAL, NUMSUCURSAL) VALUES (9800, '98')")
         Ejecutar("INSERT INTO TELVEZA.dbo.TIPOCOMPROBANTE (CODCOMPROBANTE, NUMTIPOCOMPRO) VALUES (30, '30'), (16, '16')")
         For c As Integer = 9801 To 9804
             Ejecutar("INSERT INTO TELVEZA.dbo.CLIENTES (CODCLIENTE, NUMCLIENTE, NOMBRE, APELLIDO, NUMCEDULA, RUC, CODZONA, DIRECCION, TELEFONO, CELULAR, FAX, EMAIL, WEB, OBSERVACION, CODEMPRESA) " &
                      "VALUES (@p0, @p1, 'Cliente', @p1, @p2, @p3, 0, '', '', '', '', '', '', '', 1)", c, "C" & c, c & "000", "800" & c & "-" & (c - 9800))
         Next
+        Ejecutar("INSERT INTO TELVEZA.dbo.CLIENTES (CODCLIENTE, NUMCLIENTE, NOMBRE, APELLIDO, NUMCEDULA, RUC, CODZONA, DIRECCION, TELEFONO, CELULAR, FAX, EMAIL, WEB, OBSERVACION, CODEMPRESA) " &
+                 "VALUES (9805, 'C9805', 'Cliente', 'C9805', '9805000', '', 0, '', '', '', '', '', '', '', 1)")
         Nota("001-098-0000001", 30, 9801, "10/01/2031")
         Nota("001-098-0000002", 16, 9802, "31/01/2031")
         Nota("001-098-0000003", 30, 9801, "05/06/2031")
         Nota("001-098-0000004", 30, 9803, "10/02/2031")
         Nota("001-098-0000005", 30, 9804, "10/03/2031")
         Nota("001-098-0000006", 16, 9804, "20/03/2031")
+        Nota("001-098-0000008", 30, 9805, "25/03/2031")
         Nota("001-098-0000007", 30, 9801, "10/07/2031")
     End Sub
 
@@ -168,6 +171,9 @@ Public Class ConfirmaNetDevolucionTests
         Assert.AreEqual("C9804 NC", Ejecutar("SELECT RTRIM(NUMPROVEEDOR) FROM PROVEEDOR WHERE RUC = '8009804-4'"))
         Assert.AreEqual("Los datos ya han sido actualizados", Pulsar(Pantalla.cmdClientes, DialogResult.Yes))
         Assert.AreEqual(1, Ejecutar("SELECT COUNT(*) FROM PROVEEDOR WHERE RUC = '8009804-4'"))
+        ' The import then finds both: the customer without RUC by its cedula.
+        Llenar("01/03/2031", "31/03/2031")
+        Assert.AreEqual("Se copiaron correctamente  3 notas de creditos de las tiendas", Pulsar(Pantalla.cmdImportar, DialogResult.Yes))
     End Sub
 
     <Test>

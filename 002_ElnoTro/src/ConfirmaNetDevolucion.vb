@@ -1790,8 +1790,10 @@ Partial Public Class ConfirmaNetDevolucion
                         CODZONA = sentFuncion.Descripcion_Tabla_VENTAS("DESZONA", "ZONA", "CODZONA", Fila("CODZONA"), Principal.EmpCodigo)
                         CODZONA2 = sentFuncion.Descripcion_Tabla("CODZONA", "ZONA", "DESZONA", CODZONA.Trim(), Principal.EmpCodigo)
                     End If
+                    ' The import finds the supplier by the customer's RUC, or by the cedula when the
+                    ' customer has no RUC, so that key is what goes into RUC.
                     If Not Fila("GUION") = "-" Then
-                        GUION = Fila("RUC")
+                        GUION = IIf(Trim(Fila("RUC") & "") = "", Fila("NUMCEDULA"), Fila("RUC"))
                     Else
                         GUION = Fila("RUC")
                     End If
