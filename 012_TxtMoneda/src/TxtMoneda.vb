@@ -1,8 +1,7 @@
 Imports System.Globalization
 
 ''' <summary>
-''' Entry of an amount of money. It accepts digits, one decimal sign and a leading minus;
-''' TextoSQL writes an amount that comes from the database into it.
+''' Entry of an amount of money; TextoSQL writes an amount that comes from the database into it.
 ''' </summary>
 Public Class TxtMoneda
     Inherits TextBox
@@ -76,19 +75,6 @@ Public Class TxtMoneda
             Return False
         End Try
     End Function
-
-    ''' <summary>
-    ''' Keeps the typing to an amount: digits, one decimal sign (point or comma) and a leading
-    ''' minus. Control keys pass to the form.
-    ''' </summary>
-    Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
-        MyBase.OnKeyPress(e)
-        If e.Handled OrElse Char.IsControl(e.KeyChar) OrElse Char.IsDigit(e.KeyChar) Then Return
-        Dim resto As String = Text.Remove(SelectionStart, SelectionLength)
-        If (e.KeyChar = "."c OrElse e.KeyChar = ","c) AndAlso resto.IndexOfAny(New Char() {"."c, ","c}) < 0 Then Return
-        If e.KeyChar = "-"c AndAlso SelectionStart = 0 AndAlso Not resto.StartsWith("-") Then Return
-        e.Handled = True
-    End Sub
 
     ''' <summary>
     ''' Text left that is no amount is replaced by TxtMonedaBase; an empty box stays empty.
