@@ -7,7 +7,8 @@ Imports NUnit.Framework
 ''' <summary>
 ''' Funcion.Funcion jobs on the stand-in. Its rows: cost centre 91 and account 9100 of company 1,
 ''' cost centres 9201 and 9205 of company 92, the settings of company 93 (currencies 2 and 1) with
-''' their quotes, currencies 9401 and 9402 of company 94, system S95 with module 95, supplier,
+''' their quotes, currencies 9401 and 9402 of company 94, system S95 with module 95 and the rights of
+''' users 1 and 2 on it, supplier,
 ''' customer, purchase and sale 9600.
 ''' </summary>
 <TestFixture>
@@ -125,6 +126,10 @@ Public Class FuncionBaseTests
         Assert.IsTrue(B(8).Visible)
         Assert.AreEqual(95, Fn.Entrar_OpciondeMenu(1, "MODULO 95", 1, "S95"))
         Assert.AreEqual(0, Fn.Entrar_OpciondeMenu(1, "MODULO 95", 1, "S96"))
+        ' User 2 may only give discounts on the module, and that is enough to enter it.
+        BaseDeDatos.Ejecutar("INSERT INTO MODULOUSUARIO (CODMODULO, CODUSUARIO, CODEMPRESA, [SELECT], [INSERT], [UPDATE], [DELETE], [PRINT], VENCIDAS, LIMITECREDITO, [DESC], ANULAR) " &
+                             "VALUES (95, 2, 1, 0, 0, 0, 0, 0, 0, 0, 1, 0)")
+        Assert.AreEqual(95, Fn.Entrar_OpciondeMenu(2, "MODULO 95", 1, "S95"))
     End Sub
 
     <Test>
@@ -143,11 +148,13 @@ Public Class FuncionBaseTests
         BaseDeDatos.Ejecutar("INSERT INTO PROVEEDOR (CODPROVEEDOR, CODEMPRESA, APELLIDO, NOMBRE, RUC) VALUES (9600, 1, 'Zarate', 'Eva', '80096000-1')")
         BaseDeDatos.Ejecutar("INSERT INTO CONCOMPRAS (CODCONCOMPRA, CODEMPRESA, CODPROVEEDOR, FECCOMPROBANTE, CODASIENTO) VALUES (9600, 1, 9600, '05/03/2024', 9600)")
         BaseDeDatos.Ejecutar("INSERT INTO CLIENTES (CODCLIENTE, CODEMPRESA, APELLIDO, NOMBRE) VALUES (9600, 1, 'Zarate', 'Luis')")
-        BaseDeDatos.Ejecutar("INSERT INTO CONVENTAS (CODCONVENTAS, CODEMPRESA, CODCLIENTE, CODIVA, NUMCOMPROBANTE, FECCOMPROBANTE) VALUES (9600, 1, 9600, 1, '9600', '05/03/2024')")
+        BaseDeDatos.Ejecutar("INSERT INTO CONVENTAS (CODCONVENTAS, CODEMPRESA, CODCLIENTE, CODIVA, NUMCOMPROBANTE, FECCOMPROBANTE, CODASIENTO) VALUES (9600, 1, 9600, 1, '9600', '05/03/2024', 9601)")
         CollectionAssert.Contains(Valores(Fn.BuscarMovimientoCompra(1, 1, MIVA:=True), "DESCRIPCION"), "Zarate, Eva")
         CollectionAssert.Contains(Valores(Fn.BuscarMovimientoVenta(1, 1), "DESCRIPCION"), "Zarate, Luis")
         Assert.AreEqual(" Compras", Fn.AsientoDeDonde(1, 9600))
-        Assert.AreEqual(" ", Fn.AsientoDeDonde(1, 9699))
+        Assert.AreEqual(" Ventas", Fn.AsientoDeDonde(1, 9601))
+        ' An entry of neither ledger gets no name.
+        Assert.AreEqual("", Trim(Fn.AsientoDeDonde(1, 9699)))
     End Sub
 
     <Test>

@@ -297,7 +297,7 @@ Public Class Funcion
             End Try
             'buscamos en VENTAS
             sql = ""
-            sql = "select isnull(CON.CODCONVENTA, 0) AS Resultado from CONVENTAS CON " & _
+            sql = "select isnull(CON.CODCONVENTAS, 0) AS Resultado from CONVENTAS CON " & _
                   "where  CON.CODEMPRESA = " & CStr(Codigo_De_Empresa) & " AND CON.CODASIENTO = " & CStr(Codigo_De_Asiento) & ""
             cmd = New SqlClient.SqlCommand(sql, cnn)
             dr = cmd.ExecuteReader
@@ -1763,7 +1763,7 @@ Public Class Funcion
         "set @CodUsuario = " & CStr(CodUsuario) & " " & _
         "set @codempresa = " & CStr(CodEmpresa) & " " & _
         "set @codmodulo  = @pmodulo " & _
-         "select isnull(MU.codmodulo,0) as modulo, (MU.[SELECT]) AS S, (MU.[INSERT]) AS I , (MU.[UPDATE]) AS U, (MU.[DELETE]) AS D, (MU.[PRINT]) AS P, (MU.VENCIDAS) AS V, (MU.LIMITECREDITO) AS L, (MU.[DESC]) AS D,(MU.ANULAR) AS A " & _
+         "select isnull(MU.codmodulo,0) as modulo, (MU.[SELECT]) AS S, (MU.[INSERT]) AS I , (MU.[UPDATE]) AS U, (MU.[DELETE]) AS D, (MU.[PRINT]) AS P, (MU.VENCIDAS) AS V, (MU.LIMITECREDITO) AS L, (MU.[DESC]) AS De,(MU.ANULAR) AS A " & _
          "from MODULOUSUARIO MU, MODULOS M, SISTEMAS S " & _
          "WHERE MU.CODUSUARIO = @CODUSUARIO AND MU.CODMODULO = M.CODMODULO " & _
          "AND S.NUMSISTEMAS = @pnumsistema AND M.CODSISTEMAS = S.CODSISTEMAS " & _
@@ -1775,7 +1775,7 @@ Public Class Funcion
             dr = cmd.ExecuteReader
             Try
                 dr.Read()
-                If dr.Item("S") = 0 And dr.Item("I") = 0 And dr.Item("U") = 0 And dr.Item("D") = 0 And dr.Item("P") = 0 And dr.Item("V") = 0 And dr.Item("L") = 0 And dr.Item("D") = 0 And dr.Item("A") = 0 Then
+                If dr.Item("S") = 0 And dr.Item("I") = 0 And dr.Item("U") = 0 And dr.Item("D") = 0 And dr.Item("P") = 0 And dr.Item("V") = 0 And dr.Item("L") = 0 And dr.Item("De") = 0 And dr.Item("A") = 0 Then
                     Return 0
                 Else
                     Return dr.Item("modulo")
