@@ -11,7 +11,7 @@ Public Class ClientesTests
     <Test>
     Public Sub ClienteSeGrabaListaDescribeModificaYBorra()
         BaseDeDatos.Ejecutar("INSERT INTO PLANCUENTAS (CODPLANCUENTA, CODEMPRESA, NUMPLANCUENTA, DESPLANCUENTA) VALUES (8100, 1, '1.1.4', 'Deudores por ventas')")
-        Dim Codigo As Integer = Clientes.Insertar("C81", "Maria", "Lopez", 1, 1, "0", 0, 0, 0, 0, "2345678", "80081000-1", "Calle 3",
+        Dim Codigo As Integer = Clientes.Insertar("C81", "Maria", "Lopez", 1, 1, "8100", 0, 0, 0, 0, "2345678", "80081000-1", "Calle 3",
                                                   "021 222", "", "", "maria@correo.py", "", "1500.5", "01/02/2024", "", "Nota", 30, "CREDITO")
         Assert.AreNotEqual(0, Codigo)
         Assert.AreEqual(1, Clientes.DsRecorrerCodigo(1).Tables(0).Select("CODCLIENTE = " & Codigo).Length)
@@ -20,12 +20,13 @@ Public Class ClientesTests
         Assert.AreEqual("01/02/2024", Fila("FECHAINGRESO"))
         Assert.AreEqual(1500.5D, Fila("LIMCREDITO"))
         Assert.AreEqual(0D, Fila("PORCENTAJE"))
+        Assert.AreEqual("1.1.4", Fila("NUMPLANCUENTA"))
 
-        Assert.IsTrue(Clientes.Modificar(Codigo, "C81", "Maria Jose", "Lopez", 1, 1, "8100", 0, 0, 0, 0, "2345678", "80081000-1", "Calle 4",
+        Assert.IsTrue(Clientes.Modificar(Codigo, "C81", "Maria Jose", "Lopez", 1, 1, "0", 0, 0, 0, 0, "2345678", "80081000-1", "Calle 4",
                                          "021 222", "", "", "maria@correo.py", "", "2000", "01/02/2024", "5", "Nota", 60, "CREDITO"))
         Fila = Clientes.DsRecorrerDescripcion(Codigo, 1).Tables(0).Rows(0)
         Assert.AreEqual("Maria Jose", Fila("NOMBRE"))
-        Assert.AreEqual("1.1.4", Fila("NUMPLANCUENTA"))
+        Assert.AreEqual("", Fila("NUMPLANCUENTA"))
         Assert.AreEqual(60, Fila("DIASVENCIMIENTO"))
 
         Assert.IsTrue(Clientes.Eliminar(CStr(Codigo)))

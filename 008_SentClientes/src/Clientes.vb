@@ -123,7 +123,7 @@ Public Class Clientes
     "@nombre, " & _
     "@apellido, " & _
     usugra & "," & _
-    codempresa & ", NULL , " & _
+    codempresa & ", " & codplancuenta & " , " & _
     codzona & ", " & _
     codcobrador & ", " & _
     codvendedor & ", " & _
