@@ -69,8 +69,14 @@ Public Class LibroVentaTests
                                       "1650", "150", "1", "1", "1500", 8600, "", "", 8600, "10", "11", 0, "Debe", "Haber", 0))
         Assert.AreEqual(150D, BaseDeDatos.Ejecutar("SELECT IMPORTEIVA FROM CONVENTAS WHERE CODCONVENTAS = @p0", Codigo))
 
+        ' Its lines go with it, and the next sale takes the freed number with lines of its own.
         Assert.IsTrue(Libro.Eliminar(CStr(Codigo)))
         Assert.AreEqual(0, Cuenta("CONVENTAS", Codigo))
+        Assert.AreEqual(0, Cuenta("CONVENTASDETALLE", Codigo))
+        Assert.AreEqual(0, Cuenta("MAGICIVA", Codigo))
+        Assert.AreEqual(CStr(Codigo), Vender("860008", "10/03/2024")(0))
+        Assert.AreEqual(2, Cuenta("CONVENTASDETALLE", Codigo))
+        Assert.AreEqual(1, Cuenta("MAGICIVA", Codigo))
     End Sub
 
     <Test>

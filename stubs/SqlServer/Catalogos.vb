@@ -43,9 +43,10 @@ Public Class Catalogos
         End SyncLock
     End Function
 
-    ''' <summary>A connection to a SQLite file, with this stand-in's functions and collations.</summary>
+    ''' <summary>A connection to a SQLite file, with this stand-in's functions and collations, that
+    ''' honours the relations the schema declares (REFERENCES … ON DELETE CASCADE).</summary>
     Public Shared Function Abrir(ByVal Ruta As String) As SqliteConnection
-        Dim Cadena As New SqliteConnectionStringBuilder With {.DataSource = Ruta, .Pooling = False, .DefaultTimeout = 60}
+        Dim Cadena As New SqliteConnectionStringBuilder With {.DataSource = Ruta, .Pooling = False, .DefaultTimeout = 60, .ForeignKeys = True}
         Dim Conexion As New SqliteConnection(Cadena.ToString())
         Conexion.Open()
         Funciones.Registrar(Conexion)
