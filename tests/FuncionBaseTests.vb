@@ -154,7 +154,7 @@ Public Class FuncionBaseTests
         Assert.AreEqual(" Compras", Fn.AsientoDeDonde(1, 9600))
         Assert.AreEqual(" Ventas", Fn.AsientoDeDonde(1, 9601))
         ' An entry of neither ledger gets no name.
-        Assert.AreEqual("", Trim(Fn.AsientoDeDonde(1, 9699)))
+        Assert.IsNull(Fn.AsientoDeDonde(1, 9699))
     End Sub
 
     <Test>
