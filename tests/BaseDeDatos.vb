@@ -71,6 +71,25 @@ Public Class BaseDeDatos
         If Datos IsNot Nothing AndAlso Directory.Exists(Datos) Then Directory.Delete(Datos, True)
     End Sub
 
+    ''' <summary>
+    ''' Runs Accion while the Conect of Total.xml is Cadena, then puts Conexion back. With a small Max
+    ''' Pool Size and Connect Timeout, a call that leaves its connection open makes a later one fail.
+    ''' </summary>
+    Public Shared Sub ConConect(ByVal Cadena As String, ByVal Accion As Action)
+        Conect(Cadena)
+        Try
+            Accion()
+        Finally
+            Conect(Conexion)
+        End Try
+    End Sub
+
+    Private Shared Sub Conect(ByVal Cadena As String)
+        Dim Total As XDocument = XDocument.Load(ArchivoTotal)
+        Total.<configuration>.<Usuario>.<add>.First(Function(x) x.@key = "Conect").@value = Cadena
+        Total.Save(ArchivoTotal)
+    End Sub
+
     ''' <summary>Runs a SQL text whose values are @p0, @p1… and gives the first value it returns, if any.</summary>
     Public Shared Function Ejecutar(ByVal Sql As String, ByVal ParamArray Valores() As Object) As Object
         Using Cnn As New SqlConnection(Conexion), Cmd As New SqlCommand(Sql, Cnn)

@@ -1,6 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.IO.Compression
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports NUnit.Framework
 
@@ -55,6 +56,9 @@ Public Class FuncionBaseTests
         CollectionAssert.Contains(Valores(Fn.BuscarCuenta("1", 2), "SubCuenta"), "9.1.1")
         Assert.AreEqual(1, Fn.Buscar2("CODCENTRO", "NUMCENTRO", "DESCENTRO", "CENTROCOSTO", "1").Select("Codigo = 91").Length)
         Assert.AreEqual(1, Fn.CargarBuscadorGrilla("CENTROCOSTO", "CODCENTRO", "NUMCENTRO", "DESCENTRO", "1", 1).Select("DESCRIPCION = 'Centro 91'").Length)
+        ' The grid loader closes the connection it opened.
+        Dim Conexion As SqlConnection = GetType(Funcion.Funcion).GetField("cnn", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Fn)
+        Assert.AreEqual(ConnectionState.Closed, Conexion.State)
     End Sub
 
     <Test>
@@ -124,6 +128,9 @@ Public Class FuncionBaseTests
         B(8).Visible = False
         Assert.IsTrue(Fn.Otorgarpermisos_sin_reporte_anular("MODULO 95", "S95", 1, "", "", "", "", B(0), B(1), B(2), B(3), B(4), B(5), B(6), B(7), B(8), 1))
         Assert.IsTrue(B(8).Visible)
+        ' Those rights are company 1's: in company 2 the user gets none.
+        Assert.IsFalse(Fn.Otorgarpermisos_sin_reporte("MODULO 95", "S95", 1, "", "", "", "", B(0), B(1), B(2), B(3), B(4), B(5), B(6), B(7), 2))
+        Assert.IsTrue(B.Take(8).All(Function(x) Not x.Visible))
         Assert.AreEqual(95, Fn.Entrar_OpciondeMenu(1, "MODULO 95", 1, "S95"))
         Assert.AreEqual(0, Fn.Entrar_OpciondeMenu(1, "MODULO 95", 1, "S96"))
         ' User 2 may only give discounts on the module, and that is enough to enter it.
@@ -155,6 +162,13 @@ Public Class FuncionBaseTests
         Assert.AreEqual(" Ventas", Fn.AsientoDeDonde(1, 9601))
         ' An entry of neither ledger gets no name.
         Assert.IsNull(Fn.AsientoDeDonde(1, 9699))
+        ' Closing the lookup's reader gives its connection back, so a pool of two is enough.
+        BaseDeDatos.ConConect(BaseDeDatos.Conexion & ";Max Pool Size=2;Connect Timeout=1",
+                              Sub()
+                                  For i As Integer = 1 To 3
+                                      CollectionAssert.IsNotEmpty(Valores(Fn.BuscarMovimientoCompra(1, 1, MIVA:=True), "DESCRIPCION"))
+                                  Next
+                              End Sub)
     End Sub
 
     <Test>
@@ -162,6 +176,7 @@ Public Class FuncionBaseTests
         Dim Carpeta As String = Path.Combine(Path.GetTempPath(), "ElnoTro-respaldo-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Carpeta)
         Try
+            Assert.IsFalse(New Funcion.Funcion().Backup(Path.Combine(Carpeta, "no-existe"), False, False))
             Assert.IsTrue(Fn.Backup(Carpeta, False, False))
             Assert.AreEqual(1, Directory.GetFiles(Carpeta, "*.ondabck").Length)
             Assert.IsTrue(Fn.Backup(Carpeta, True, True))

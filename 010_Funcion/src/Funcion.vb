@@ -92,7 +92,7 @@ Public Class Funcion
         Catch ex As Exception
             Return False
         Finally
-            dr.Close()
+            If Not dr Is Nothing Then dr.Close()
             cnn.Close()
         End Try
     End Function
@@ -339,7 +339,7 @@ Public Class Funcion
             cmd = New SqlClient.SqlCommand(sql, cnn)
             cmd.Parameters.AddWithValue("@usuario", If(nombre_usuario, ""))
             cmd.Parameters.AddWithValue("@password", If(password, ""))
-            dr = cmd.ExecuteReader
+            dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             Return dr
         Finally
         End Try
@@ -648,7 +648,7 @@ Public Class Funcion
 
         Try
             cmd = New SqlClient.SqlCommand(sql, NNN)
-            dr = cmd.ExecuteReader()
+            dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             Return dr
         Finally
 
@@ -733,7 +733,7 @@ Public Class Funcion
 
         Try
             cmd = New SqlClient.SqlCommand(sql, NNN)
-            dr = cmd.ExecuteReader()
+            dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             Return dr
         Finally
 
@@ -805,12 +805,12 @@ Public Class Funcion
                 sql = String_Aparte_Que_Reemplaza_A_Los_Otros_Parametros
             End If
 
-            dt.Rows.Clear()
+            dt = New DataTable
             da = New SqlClient.SqlDataAdapter(sql, cnn)
             da.Fill(dt)
             Return dt
         Finally
-
+            cnn.Close()
         End Try
     End Function
 
@@ -1452,8 +1452,9 @@ Public Class Funcion
             sql = "SELECT M.CODMODULO, S.CODSISTEMAS, MU.CODUSUARIO, (MU.[SELECT])AS S, (MU.[INSERT])AS I , (MU.[UPDATE])AS U, (MU.[DELETE]) AS D, (MU.[PRINT])AS P, (MU.VENCIDAS)AS V, (MU.LIMITECREDITO)AS L, (MU.[DESC])AS D,(MU.ANULAR)AS A" & _
                   " FROM MODULOS M, SISTEMAS S, MODULOUSUARIO MU WHERE S.NUMSISTEMAS = @numsistemas" & _
                   " AND MU.CODUSUARIO = " & CStr(Codigo_De_Usuario) & " AND M.DESMODULO = @desmodulo" & _
-                  " AND M.CODMODULO = MU.CODMODULO AND M.CODSISTEMAS = S.CODSISTEMAS "
+                  " AND M.CODMODULO = MU.CODMODULO AND M.CODSISTEMAS = S.CODSISTEMAS AND MU.CODEMPRESA = @codempresa "
             Obj_Commando.CommandText = sql
+            Obj_Commando.Parameters.AddWithValue("@codempresa", Codigo_De_Empresa)
             Obj_Commando.Parameters.AddWithValue("@numsistemas", If(Num_De_Sistemas, ""))
             Obj_Commando.Parameters.AddWithValue("@desmodulo", If(Descripcion_De_Modulo, ""))
             Obj_Commando.ExecuteNonQuery()
@@ -1534,8 +1535,9 @@ Public Class Funcion
             sql = "SELECT M.CODMODULO, S.CODSISTEMAS, MU.CODUSUARIO, (MU.[SELECT])AS S, (MU.[INSERT])AS I , (MU.[UPDATE])AS U, (MU.[DELETE]) AS D, (MU.[PRINT])AS P, (MU.VENCIDAS)AS V, (MU.LIMITECREDITO)AS L, (MU.[DESC])AS D,(MU.ANULAR)AS A" & _
                   " FROM MODULOS M, SISTEMAS S, MODULOUSUARIO MU WHERE S.NUMSISTEMAS = @numsistemas" & _
                   " AND MU.CODUSUARIO = " & CStr(Codigo_De_Usuario) & " AND M.DESMODULO = @desmodulo" & _
-                  " AND M.CODMODULO = MU.CODMODULO AND M.CODSISTEMAS = S.CODSISTEMAS "
+                  " AND M.CODMODULO = MU.CODMODULO AND M.CODSISTEMAS = S.CODSISTEMAS AND MU.CODEMPRESA = @codempresa "
             Obj_Commando.CommandText = sql
+            Obj_Commando.Parameters.AddWithValue("@codempresa", Codigo_De_Empresa)
             Obj_Commando.Parameters.AddWithValue("@numsistemas", If(Num_De_Sistemas, ""))
             Obj_Commando.Parameters.AddWithValue("@desmodulo", If(Descripcion_De_Modulo, ""))
             Obj_Commando.ExecuteNonQuery()
@@ -1604,8 +1606,9 @@ Public Class Funcion
             sql = "SELECT M.CODMODULO, S.CODSISTEMAS, MU.CODUSUARIO, (MU.[SELECT])AS S, (MU.[INSERT])AS I , (MU.[UPDATE])AS U, (MU.[DELETE]) AS D, (MU.[PRINT])AS P, (MU.VENCIDAS)AS V, (MU.LIMITECREDITO)AS L, (MU.[DESC])AS D,(MU.ANULAR)AS A" & _
                   " FROM MODULOS M, SISTEMAS S, MODULOUSUARIO MU WHERE S.NUMSISTEMAS = @numsistemas" & _
                   " AND MU.CODUSUARIO = " & CStr(Codigo_De_Usuario) & " AND M.DESMODULO = @desmodulo" & _
-                  " AND M.CODMODULO = MU.CODMODULO AND M.CODSISTEMAS = S.CODSISTEMAS "
+                  " AND M.CODMODULO = MU.CODMODULO AND M.CODSISTEMAS = S.CODSISTEMAS AND MU.CODEMPRESA = @codempresa "
             Obj_Commando.CommandText = sql
+            Obj_Commando.Parameters.AddWithValue("@codempresa", Codigo_De_Empresa)
             Obj_Commando.Parameters.AddWithValue("@numsistemas", If(Num_De_Sistemas, ""))
             Obj_Commando.Parameters.AddWithValue("@desmodulo", If(Descripcion_De_Modulo, ""))
             Obj_Commando.ExecuteNonQuery()
@@ -1680,8 +1683,9 @@ Public Class Funcion
             sql = "SELECT M.CODMODULO, S.CODSISTEMAS, MU.CODUSUARIO, (MU.[SELECT])AS S, (MU.[INSERT])AS I , (MU.[UPDATE])AS U, (MU.[DELETE]) AS D, (MU.[PRINT])AS P, (MU.VENCIDAS)AS V, (MU.LIMITECREDITO)AS L, (MU.[DESC])AS D,(MU.ANULAR)AS A" & _
                   " FROM MODULOS M, SISTEMAS S, MODULOUSUARIO MU WHERE S.NUMSISTEMAS = @numsistemas" & _
                     " AND MU.CODUSUARIO = " & CStr(Codigo_De_Usuario) & " AND M.DESMODULO = @desmodulo" & _
-                    " AND M.CODMODULO = MU.CODMODULO AND M.CODSISTEMAS = S.CODSISTEMAS "
+                    " AND M.CODMODULO = MU.CODMODULO AND M.CODSISTEMAS = S.CODSISTEMAS AND MU.CODEMPRESA = @codempresa "
             Obj_Commando.CommandText = sql
+            Obj_Commando.Parameters.AddWithValue("@codempresa", Codigo_De_Empresa)
             Obj_Commando.Parameters.AddWithValue("@numsistemas", If(Num_De_Sistemas, ""))
             Obj_Commando.Parameters.AddWithValue("@desmodulo", If(Descripcion_De_Modulo, ""))
             Obj_Commando.ExecuteNonQuery()
@@ -1851,7 +1855,7 @@ Public Class Funcion
     Function CargarBuscadorGrilla(ByVal nombre_tabla As String, ByVal nombre_codigo As String, ByVal nombre_numcodigo As String, ByVal nombre_descripcion As String, ByVal EmpCodigo As String, ByVal Orden As Integer, Optional ByVal sentencia_where As String = "", Optional ByVal groupby As String = "", Optional ByVal having As String = "", Optional ByVal ordenby As String = "", Optional ByVal Campo1 As String = "", Optional ByVal Campo2 As String = "", Optional ByVal Campo3 As String = "", Optional ByVal Campo4 As String = "") As DataTable
         Dim dt1 As DataTable
         Try
-            dt.Rows.Clear()
+            dt = New DataTable
             ser = New BD.ABD
             cnn = ser.Abrir
             sql = ""
@@ -1905,6 +1909,8 @@ Public Class Funcion
         Catch err As Exception
             MsgBox(err.ToString)
             Exit Function
+        Finally
+            cnn.Close()
         End Try
     End Function
 
