@@ -24,9 +24,9 @@ Public Class LibroVentaTests
     End Sub
 
     ''' <summary>A sale of 1000 + 100 VAT to customer 8600, through LibroVenta.Insertar.</summary>
-    Private Function Vender(ByVal Numero As String, ByVal Fecha As String, Optional ByVal Sucursal As String = "1") As String()
+    Private Function Vender(ByVal Numero As String, ByVal Fecha As String, Optional ByVal Sucursal As String = "1", Optional ByVal Comentario As String = "Debe") As String()
         Return Libro.Insertar(0, 1, 1, "8600", Sucursal, "1", "8600", "8602", "8601", "8603", Numero, Fecha, "1", "0", "0",
-                              "1100", "100", "1", "1", "1000", 8600, "", "", 8600, "10", "11", 0, "Debe", "Haber", 0, "1", "12345")
+                              "1100", "100", "1", "1", "1000", 8600, "", "", 8600, "10", "11", 0, Comentario, "Haber", 0, "1", "12345")
     End Function
 
     Private Function InsertarMIVA(ByVal Numero As String, ByVal Detalle As DataTable) As String()
@@ -53,9 +53,11 @@ Public Class LibroVentaTests
 
     <Test>
     Public Sub VentaSeGrabaListaDescribeModificaYBorra()
-        Dim Codigo As Long = CLng(Vender("860001", "10/03/2024")(0))
+        ' A comment is kept as typed, apostrophe included.
+        Dim Codigo As Long = CLng(Vender("860001", "10/03/2024", Comentario:="Venta de D'Ana")(0))
         Assert.AreEqual(1, Cuenta("CONVENTAS", Codigo))
         Assert.AreEqual(2, Cuenta("CONVENTASDETALLE", Codigo))
+        Assert.AreEqual("Venta de D'Ana", BaseDeDatos.Ejecutar("SELECT COMENTARIO FROM CONVENTASDETALLE WHERE CODCONVENTAS = @p0 AND CONLINEA = 1", Codigo))
         Assert.AreEqual(1, Cuenta("MAGICIVA", Codigo))
 
         Assert.AreEqual(1, Libro.DsRecorrerCodigo(1, "01/03/2024", "31/03/2024").Tables(0).Select("CODCONVENTAS = " & Codigo).Length)
@@ -66,8 +68,9 @@ Public Class LibroVentaTests
         Assert.AreEqual(#3/10/2024#, Venta("FECCOMPROBANTE"))
 
         Assert.IsTrue(Libro.Modificar(Codigo, 1, 1, "8600", "1", "1", "8600", "8602", "8601", "8603", "860001", "11/03/2024", "1", "0", "0",
-                                      "1650", "150", "1", "1", "1500", 8600, "", "", 8600, "10", "11", 0, "Debe", "Haber", 0))
+                                      "1650", "150", "1", "1", "1500", 8600, "", "", 8600, "10", "11", 0, "Venta de D'Ana", "Haber", 0))
         Assert.AreEqual(150D, BaseDeDatos.Ejecutar("SELECT IMPORTEIVA FROM CONVENTAS WHERE CODCONVENTAS = @p0", Codigo))
+        Assert.AreEqual("Venta de D'Ana", BaseDeDatos.Ejecutar("SELECT COMENTARIOD FROM CONVENTAS WHERE CODCONVENTAS = @p0", Codigo))
 
         ' Its lines go with it, and the next sale takes the freed number with lines of its own.
         Assert.IsTrue(Libro.Eliminar(CStr(Codigo)))
@@ -85,6 +88,7 @@ Public Class LibroVentaTests
         Assert.AreEqual(Codigo, Libro.Existe_Comprobante(8600, "F86", "860002", 1, "01/03/2024", "31/03/2024"))
         Assert.AreEqual(0, Libro.Existe_Comprobante(8600, "F86", "860002", 1, "11/03/2024", "31/03/2024"))
         Assert.AreEqual(0, Libro.Existe_Comprobante(8600, "F86", "869999", 1, "01/03/2024", "31/03/2024"))
+        Assert.AreEqual(0, Libro.Existe_Comprobante(8600, "F86", "86'0002", 1, "01/03/2024", "31/03/2024"))
     End Sub
 
     <Test>
@@ -94,6 +98,13 @@ Public Class LibroVentaTests
         Assert.AreEqual(CStr(Venta), Vender(CStr(Comprobante), "10/03/2024")(1))
         Assert.AreEqual(Venta + 1, Libro.NuevaVenta(1))
         Assert.AreEqual(Comprobante + 1, Libro.NuevoComprobante(1))
+        ' Each number is read on a connection that is given back, so a pool of two is enough.
+        BaseDeDatos.ConConect(BaseDeDatos.Conexion & ";Max Pool Size=2;Connect Timeout=1",
+                              Sub()
+                                  For i As Integer = 1 To 3
+                                      Assert.AreEqual(Comprobante + 1, Libro.NuevoComprobante(1))
+                                  Next
+                              End Sub)
     End Sub
 
     <Test>

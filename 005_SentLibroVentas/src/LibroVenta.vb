@@ -20,7 +20,7 @@ Public Class LibroVenta
     Dim fecha, b As DateTime
     Public Function Ajuste(ByVal importe As Decimal, ByVal candecimales As Integer)
 
-        If CDbl(CDec(importe - Int(importe))) = 0.5 Then importe = CDec(CDbl(importe) + 0.01)
+        If CDbl(CDec(importe * CDec(10 ^ candecimales) - Int(importe * CDec(10 ^ candecimales)))) = 0.5 Then importe = CDec(CDbl(importe) + 0.01 / 10 ^ candecimales)
         importe = Math.Round(importe, candecimales)
         Return importe
     End Function
@@ -116,7 +116,7 @@ Public Class LibroVenta
                         "NULL , " & _
                         "NULL, " & _
                         "'" & cuentaI & "', " & _
-                        "'" & numComprobante & "', " & _
+                        "@NumComprobante, " & _
                         "'" & fecComprobante & "', " & _
                         "'" & tipoIva & "', " & _
                         "'" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "', " & _
@@ -142,11 +142,11 @@ Public Class LibroVenta
 
                     If CDbl(cuentaD) <> 0 Then
                         Me.sql = sql & "INSERT INTO CONVENTASDETALLE(CODCONVENTAS,CONLINEA,CODPLANCUENTA,IMPORTEEXENTO,IMPORTENETOGRAVADO,TIPOMOVIMIENTO,COMENTARIO) " & _
-                        "VALUES('" & CodVentas & "', 1,'" & cuentaD & "', '" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "','" & SentFuncion2.Reemplazar(importeGrabada, ",", ".") & "',0, '" & Comentario_Debe & "'  )"
+                        "VALUES('" & CodVentas & "', 1,'" & cuentaD & "', '" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "','" & SentFuncion2.Reemplazar(importeGrabada, ",", ".") & "',0, @ComentarioDebe  )"
                     End If
                     If CDbl(cuentaH) <> 0 Then
                         Me.sql = sql & "INSERT INTO CONVENTASDETALLE(CODCONVENTAS,CONLINEA,CODPLANCUENTA,IMPORTEEXENTO,IMPORTENETOGRAVADO,TIPOMOVIMIENTO,COMENTARIO) " & _
-                        "VALUES('" & CodVentas & "', 2 ,'" & cuentaH & "', '" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "','" & SentFuncion2.Reemplazar(importeBaseImpo, ",", ".") & "',1, '" & Comentario_Haber & "' )"
+                        "VALUES('" & CodVentas & "', 2 ,'" & cuentaH & "', '" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "','" & SentFuncion2.Reemplazar(importeBaseImpo, ",", ".") & "',1, @ComentarioHaber )"
                     End If
 
                 Else
@@ -215,11 +215,11 @@ Public Class LibroVenta
 
                     If CDbl(cuentaD) <> 0 Then
                         Me.sql = sql & "INSERT INTO CONVENTASDETALLE(CODCONVENTAS,CONLINEA,CODPLANCUENTA,IMPORTEEXENTO,IMPORTENETOGRAVADO,TIPOMOVIMIENTO,COMENTARIO) " & _
-                                      "VALUES('" & CodVentas & "', 1,'" & cuentaD & "', '" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "','" & SentFuncion2.Reemplazar(importeGrabada, ",", ".") & "',0, '" & Comentario_Debe & "'  )"
+                                      "VALUES('" & CodVentas & "', 1,'" & cuentaD & "', '" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "','" & SentFuncion2.Reemplazar(importeGrabada, ",", ".") & "',0, @ComentarioDebe  )"
                     End If
                     If CDbl(cuentaH) <> 0 Then
                         Me.sql = sql & "INSERT INTO CONVENTASDETALLE(CODCONVENTAS,CONLINEA,CODPLANCUENTA,IMPORTEEXENTO,IMPORTENETOGRAVADO,TIPOMOVIMIENTO,COMENTARIO) " & _
-                                      "VALUES('" & CodVentas & "', 2 ,'" & cuentaH & "', '" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "','" & SentFuncion2.Reemplazar(importeBaseImpo, ",", ".") & "',1, '" & Comentario_Haber & "' )"
+                                      "VALUES('" & CodVentas & "', 2 ,'" & cuentaH & "', '" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "','" & SentFuncion2.Reemplazar(importeBaseImpo, ",", ".") & "',1, @ComentarioHaber )"
 
                     End If
 
@@ -268,7 +268,7 @@ Public Class LibroVenta
             "NULL, " & _
             "NULL, " & _
             "NULL, " & _
-            "'" & numComprobante & "', " & _
+            "@NumComprobante, " & _
             "'" & fecComprobante & "', " & _
             "" & tipoIva & ", " & _
             "'" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "', " & _
@@ -296,6 +296,9 @@ Public Class LibroVenta
 
 
             cmd = New SqlClient.SqlCommand(sql, cnn)
+            cmd.Parameters.AddWithValue("@NumComprobante", If(numComprobante, ""))
+            cmd.Parameters.AddWithValue("@ComentarioDebe", If(Comentario_Debe, ""))
+            cmd.Parameters.AddWithValue("@ComentarioHaber", If(Comentario_Haber, ""))
             cmd.ExecuteNonQuery()
 
         Catch ex As Exception
@@ -344,6 +347,7 @@ Public Class LibroVenta
                 ser2.Cerrar(cnn2)
             End Try
         Finally
+            cnn2.Close()
         End Try
 
     End Function
@@ -377,6 +381,7 @@ Public Class LibroVenta
                 dr.Close()
             End Try
         Finally
+            cnn.Close()
         End Try
 
     End Function
@@ -416,7 +421,7 @@ Public Class LibroVenta
         cnn = New SqlConnection
         cnn = ser.Abrir
 
-        b = DateTime.Parse(CStr(Now), formato)
+        b = DateTime.Parse(Now.ToString(formato), formato)
         strFecha = CStr(b)
 
         Try
@@ -429,7 +434,7 @@ Public Class LibroVenta
                       ",  CODCOMPROBANTE = " & codComprobante & "" & _
                       ", CODCENTRO = " & codCentro & "" & _
                       ", CUENTAH = " & cuentaH & ", CUENTAD = " & cuentaD & ", CUENTAI = " & cuentaI & "" & _
-                      ", NUMCOMPROBANTE = '" & numComprobante & "'" & _
+                      ", NUMCOMPROBANTE = @NumComprobante" & _
                       ", DESDETICKET = '" & DesdeTicket & "'" & _
                       ", HASTATICKET = '" & HastaTicket & "'" & _
                       ", FECCOMPROBANTE = '" & fecComprobante & "', TIPOIVA = " & tipoIva & "" & _
@@ -444,8 +449,8 @@ Public Class LibroVenta
                       ", PORCENTAJEIVA = '" & SentFuncion2.Reemplazar(porcentajeIva, ",", ".") & "'" & _
                       ", COHEFICIENTE = '" & SentFuncion2.Reemplazar(coheficienteIva, ",", ".") & "'" & _
                       ", ANULADO = '" & Anulado & "'" & _
-                      ", COMENTARIOD = '" & Comentario_Debe & "'" & _
-                      ", COMENTARIOH = '" & Comentario_Haber & "'" & _
+                      ", COMENTARIOD = @ComentarioDebe" & _
+                      ", COMENTARIOH = @ComentarioHaber" & _
                       ", ACCION = " & Generar & "" & _
                       " WHERE CODCONVENTAS = " & CodVentas & ""
             Else
@@ -457,7 +462,7 @@ Public Class LibroVenta
                       ",  CODCOMPROBANTE = " & codComprobante & "" & _
                       ", CODCENTRO = " & codCentro & "" & _
                       ", CUENTAH = NULL, CUENTAD = NULL, CUENTAI = NULL" & _
-                      ", NUMCOMPROBANTE = '" & numComprobante & "'" & _
+                      ", NUMCOMPROBANTE = @NumComprobante" & _
                       ", DESDETICKET = '" & DesdeTicket & "'" & _
                       ", HASTATICKET = '" & HastaTicket & "'" & _
                       ", FECCOMPROBANTE = '" & fecComprobante & "', TIPOIVA = " & tipoIva & "" & _
@@ -472,12 +477,15 @@ Public Class LibroVenta
                       ", PORCENTAJEIVA = '" & SentFuncion2.Reemplazar(porcentajeIva, ",", ".") & "'" & _
                       ", COHEFICIENTE = '" & SentFuncion2.Reemplazar(coheficienteIva, ",", ".") & "'" & _
                       ", ANULADO = '" & Anulado & "'" & _
-                      ", COMENTARIOD = '" & Comentario_Debe & "'" & _
-                      ", COMENTARIOH = '" & Comentario_Haber & "'" & _
+                      ", COMENTARIOD = @ComentarioDebe" & _
+                      ", COMENTARIOH = @ComentarioHaber" & _
                       ", ACCION = " & Generar & "" & _
                       " WHERE CODCONVENTAS = " & CodVentas & ""
             End If
             cmd = New SqlClient.SqlCommand(sql, cnn)
+            cmd.Parameters.AddWithValue("@NumComprobante", If(numComprobante, ""))
+            cmd.Parameters.AddWithValue("@ComentarioDebe", If(Comentario_Debe, ""))
+            cmd.Parameters.AddWithValue("@ComentarioHaber", If(Comentario_Haber, ""))
 
             ' Ejecuta el comando 
             cmd.ExecuteNonQuery()
@@ -621,12 +629,14 @@ Public Class LibroVenta
         sql = ""
         sql = "SELECT CV.CODCONVENTAS as maximo FROM CONVENTAS CV " & vbCrLf & _
               "INNER JOIN TIPOCOMPROBANTE TC ON TC.CODCOMPROBANTE = CV.CODCOMPROBANTE  " & vbCrLf & _
-              "WHERE  NUMTIPOCOMPRO = '" & NUMTIPOCOMPRO & "' AND NUMCOMPROBANTE = '" & NumComprobante & "'" & _
+              "WHERE  NUMTIPOCOMPRO = @NumTipoCompro AND NUMCOMPROBANTE = @NumComprobante" & _
               " AND CV.CODEMPRESA = " & CodEmpresa & _
               " AND FECCOMPROBANTE BETWEEN '" & FECHADESDE & "' " & _
               " AND  '" & FECHAHASTA & "'"
         Try
             cmd = New SqlClient.SqlCommand(sql, cnn)
+            cmd.Parameters.AddWithValue("@NumTipoCompro", If(NUMTIPOCOMPRO, ""))
+            cmd.Parameters.AddWithValue("@NumComprobante", If(NumComprobante, ""))
             dr = cmd.ExecuteReader
             Try
                 dr.Read()
@@ -649,12 +659,13 @@ Public Class LibroVenta
 
         sql = ""
         sql = "SELECT CODCONVENTAS as maximo FROM CONVENTAS WHERE  CODCOMPROBANTE = " & CodComprobante & "" & _
-              " AND NUMCOMPROBANTE = '" & NumComprobante & "'" & _
+              " AND NUMCOMPROBANTE = @NumComprobante" & _
               " AND FECCOMPROBANTE BETWEEN '" & fechaDesde & "'" & _
               " AND '" & fechaHasta & "'" & _
               " AND CODEMPRESA = " & CodEmpresa & ""
         Try
             cmd = New SqlClient.SqlCommand(sql, cnn)
+            cmd.Parameters.AddWithValue("@NumComprobante", If(NumComprobante, ""))
             dr = cmd.ExecuteReader
             Try
                 dr.Read()
@@ -1005,7 +1016,7 @@ Public Class LibroVenta
                         "'" & codCliente & "', " & _
                         "'" & cuentaH & "', " & _
                         "'" & cuentaD & "', " & _
-                        "'" & numComprobante & "', " & _
+                        "@NumComprobante, " & _
                         "'" & fecComprobante & "', " & _
                         "'" & tipoIva & "', " & _
                         "'" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "', " & _
@@ -1020,8 +1031,8 @@ Public Class LibroVenta
                         "'" & DesdeTicket & "', " & _
                         "'" & HastaTicket & "', " & _
                         "'" & Anulado & "', " & _
-                        "'" & Comentario_Debe & "', " & _
-                        "'" & Comentario_Haber & "', " & _
+                        "@ComentarioDebe, " & _
+                        "@ComentarioHaber, " & _
                         "" & Generar & ")"
                 Else
                     sql = ""
@@ -1118,7 +1129,7 @@ Public Class LibroVenta
                         "" & codCliente & ", " & _
                         "NULL, " & _
                         "NULL, " & _
-                        "'" & numComprobante & "', " & _
+                        "@NumComprobante, " & _
                         " '" & fecComprobante & "', " & _
                         "" & tipoIva & ", " & _
                         "'" & SentFuncion2.Reemplazar(importeExenta, ",", ".") & "', " & _
@@ -1136,6 +1147,9 @@ Public Class LibroVenta
 
             End If
 
+            cmd.Parameters.AddWithValue("@NumComprobante", If(numComprobante, ""))
+            cmd.Parameters.AddWithValue("@ComentarioDebe", If(Comentario_Debe, ""))
+            cmd.Parameters.AddWithValue("@ComentarioHaber", If(Comentario_Haber, ""))
             cmd.CommandText = sql
             cmd.ExecuteNonQuery()
 
@@ -1225,7 +1239,7 @@ Public Class LibroVenta
                       ",  CODCOMPROBANTE = " & codComprobante & "" & _
                       ", CODCENTRO = " & codCentro & "" & _
                       ", CUENTAH = " & cuentaH & ", CUENTAD = " & cuentaD & "" & _
-                      ", NUMCOMPROBANTE = '" & numComprobante & "'" & _
+                      ", NUMCOMPROBANTE = @NumComprobante" & _
                       ", DESDETICKET = '" & DesdeTicket & "'" & _
                       ", HASTATICKET = '" & HastaTicket & "'" & _
                       ", FECCOMPROBANTE = '" & fecComprobante & "', TIPOIVA = " & tipoIva & "" & _
@@ -1238,8 +1252,8 @@ Public Class LibroVenta
                       ", FECGRA = GETDATE(), " & _
                       " IMPORTEBASEIMPO = '" & SentFuncion2.Reemplazar(importeBaseImpo, ",", ".") & "'" & _
                       ", ANULADO = '" & Anulado & "'" & _
-                      ", COMENTARIOD = '" & Comentario_Debe & "'" & _
-                      ", COMENTARIOH = '" & Comentario_Haber & "'" & _
+                      ", COMENTARIOD = @ComentarioDebe" & _
+                      ", COMENTARIOH = @ComentarioHaber" & _
                       ", ACCION = " & Generar & "" & _
                       " WHERE CODCONVENTAS = " & Codigo_de_Ventas & ""
             Else
@@ -1250,7 +1264,7 @@ Public Class LibroVenta
                       ",  CODCOMPROBANTE = " & codComprobante & "" & _
                       ", CODCENTRO = " & codCentro & "" & _
                       ", CUENTAH = NULL, CUENTAD = NULL" & _
-                      ", NUMCOMPROBANTE = '" & numComprobante & "'" & _
+                      ", NUMCOMPROBANTE = @NumComprobante" & _
                       ", DESDETICKET = '" & DesdeTicket & "'" & _
                       ", HASTATICKET = '" & HastaTicket & "'" & _
                       ", FECCOMPROBANTE = '" & fecComprobante & "', TIPOIVA = " & tipoIva & "" & _
@@ -1263,11 +1277,14 @@ Public Class LibroVenta
                       ", FECGRA = GETDATE(), " & _
                       " IMPORTEBASEIMPO = '" & SentFuncion2.Reemplazar(importeBaseImpo, ",", ".") & "'" & _
                       ", ANULADO = '" & Anulado & "'" & _
-                      ", COMENTARIOD = '" & Comentario_Debe & "'" & _
-                      ", COMENTARIOH = '" & Comentario_Haber & "'" & _
+                      ", COMENTARIOD = @ComentarioDebe" & _
+                      ", COMENTARIOH = @ComentarioHaber" & _
                       ", ACCION = " & Generar & "" & _
                       " WHERE CODCONVENTAS = " & Codigo_de_Ventas & ""
             End If
+            cmd.Parameters.AddWithValue("@NumComprobante", If(numComprobante, ""))
+            cmd.Parameters.AddWithValue("@ComentarioDebe", If(Comentario_Debe, ""))
+            cmd.Parameters.AddWithValue("@ComentarioHaber", If(Comentario_Haber, ""))
             cmd.CommandText = sql
             cmd.ExecuteNonQuery()
 
