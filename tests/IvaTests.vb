@@ -1,3 +1,5 @@
+Imports System.Globalization
+Imports System.Threading
 Imports NUnit.Framework
 
 ''' <summary>
@@ -20,6 +22,15 @@ Public Class IvaTests
 
         Assert.IsTrue(Iva.Modificar(2, 1, 1, "5", "IVA 5% servicios", "5,5", "0,0521", "0", "3001", "0"))
         Assert.AreEqual(5.5D, BaseDeDatos.Ejecutar("SELECT PORCENTAJEIVA FROM IVA WHERE CODIVA = 2"))
+        ' On a machine whose culture writes the time otherwise, the change is made all the same.
+        Dim Cultura As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("ko-KR")
+        Try
+            Assert.IsTrue(Iva.Modificar(2, 1, 1, "5", "IVA 5% bienes", "5", "0,0476", "0", "3001", "0"))
+        Finally
+            Thread.CurrentThread.CurrentCulture = Cultura
+        End Try
+        Assert.AreEqual("IVA 5% bienes", BaseDeDatos.Ejecutar("SELECT DESIVA FROM IVA WHERE CODIVA = 2"))
 
         Assert.AreEqual(2, Iva.DsRecorrerCodigo(1).Tables(0).Select("CODIVA IN (1, 2)").Length)
         Dim Tasa As DataRow = Iva.DsRecorrerDescripcion(1, 1).Tables(0).Rows(0)

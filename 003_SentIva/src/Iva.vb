@@ -116,7 +116,7 @@ Public Class Iva
         cnn = New SqlClient.SqlConnection
         cnn = ser.Abrir()
 
-        b = Date.Parse(Now, formato)
+        b = Date.Parse(Now.ToString(formato), formato)
         strFecha = b
 
         If Prioridad = 1 Then
