@@ -40,8 +40,8 @@ Public Class LibroCompra
 
     Public Function Ajuste(ByVal importe As Decimal, ByVal candecimales As Integer) As Object
 
-        If importe - Int(importe) = 0.5 Then
-            importe = importe + 0.01
+        If importe * CDec(10 ^ candecimales) - Int(importe * CDec(10 ^ candecimales)) = 0.5 Then
+            importe = importe + 0.01 / 10 ^ candecimales
         End If
         importe = Math.Round(importe, candecimales)
 
@@ -86,6 +86,7 @@ Public Class LibroCompra
                 cnn.Close()
             End Try
         Finally
+            cnn.Close()
         End Try
     End Function
 
@@ -109,12 +110,10 @@ Public Class LibroCompra
         cnn = New SqlConnection()
         cnn = ser.Abrir()
 
-        'Obteniendo el nuevo codigo ,numero
-        CodCompras = sentFuncion.MaximoMas1("CODCONCOMPRA", "CONCOMPRAS", cnn)
-        NumCompras = NuevaCompra(codEmpresa)
-
-
         Try
+            'Obteniendo el nuevo codigo ,numero
+            CodCompras = sentFuncion.MaximoMas1("CODCONCOMPRA", "CONCOMPRAS", cnn)
+            NumCompras = NuevaCompra(codEmpresa)
 
             'Iniciando la Transaccion 
             myTrans = cnn.BeginTransaction(Data.IsolationLevel.ReadCommitted, "LibroComprasInsertarMIVA")
@@ -216,8 +215,8 @@ Public Class LibroCompra
 
             Try
                 myTrans.Rollback("LibroComprasInsertarMIVA")
-            Catch err As SqlException
-                If myTrans.Connection Is Nothing Then
+            Catch err As Exception
+                If myTrans Is Nothing OrElse myTrans.Connection Is Nothing Then
                 Else
                     Return vResultadoActual
                 End If
@@ -297,13 +296,14 @@ Public Class LibroCompra
                 maximo = dr("maximo") + 1
                 Return maximo
             Catch
-                Return maximo
+                Throw
             Finally
                 dr.Close()
                 cnn2.Close()
                 ser2.Cerrar(cnn2)
             End Try
         Finally
+            cnn2.Close()
         End Try
 
     End Function
@@ -314,6 +314,7 @@ Public Class LibroCompra
         sql = ""
 
         Try
+            myTrans = cnn.BeginTransaction(Data.IsolationLevel.ReadCommitted, "LibroComprasREVERTIRIMPORT")
             sql = " DELETE from MAGICIVA where CODCONCOMPRA in(SELECT CODCONCOMPRA" & _
               " FROM CONCOMPRAS C INNER JOIN SUCURSAL S ON C.CODSUCURSAL = S.CODSUCURSAL WHERE LOCALES = 1 AND CODCOMPROBANTE IN (4,82) " & CONDICION & ")" & _
               "   DELETE from DETTIPOOPERACION where CODCONCOMPRA in(SELECT CODCONCOMPRA" & _
@@ -322,10 +323,12 @@ Public Class LibroCompra
               " FROM CONCOMPRAS C INNER JOIN SUCURSAL S ON C.CODSUCURSAL = S.CODSUCURSAL WHERE LOCALES = 1 AND CODCOMPROBANTE IN (4,82) " & CONDICION & ")" & _
               "  DELETE CONCOMPRAS  FROM CONCOMPRAS C INNER JOIN SUCURSAL S ON C.CODSUCURSAL = S.CODSUCURSAL WHERE LOCALES = 1 AND CODCOMPROBANTE IN (4,82) " & CONDICION & "  "
 
-            cmd = New SqlCommand(sql, cnn)
+            cmd = New SqlCommand(sql, cnn, myTrans)
             cmd.ExecuteNonQuery()
+            myTrans.Commit()
 
         Catch Ex As Exception
+            If Not myTrans Is Nothing AndAlso Not myTrans.Connection Is Nothing Then myTrans.Rollback("LibroComprasREVERTIRIMPORT")
             Return False
         Finally
             cnn.Close()
