@@ -48,15 +48,14 @@ Public Class Proveedor
         b = Date.Parse(Now(), Me.formato)
         strFecha = b
 
-        ' This conversion runs before the Try, so an empty or non-numeric codCuenta raises to the
-        ' caller instead of returning 0. Any zero value ("0", "0.0") means no account and becomes
-        ' the "NULL" marker.
-        If CType(codCuenta, Double) = 0 Then
-            codCuenta = "NULL"
-        End If
-
         'agregar a sql
         Try
+            ' An empty or non-numeric codCuenta fails here and returns 0. Any zero value ("0",
+            ' "0.0") means no account and becomes the "NULL" marker.
+            If CType(codCuenta, Double) = 0 Then
+                codCuenta = "NULL"
+            End If
+
             sql = ""
             sql = "INSERT INTO PROVEEDOR(CODPROVEEDOR, CODUSUARIO, CODEMPRESA, NUMPROVEEDOR, NOMBRE, FECGRA, " & _
                    "APELLIDO, NUMCEDULA, RUC, DIRECCION,  TELEFONO, CELULAR, FAX, EMAIL, WEB, CODZONA, CODPLANCUENTA, OBSERVACION) VALUES(" & _
@@ -132,15 +131,13 @@ Public Class Proveedor
         b = Date.Parse(Now(), Me.formato)
         strFecha = b
 
-        ' Same account rule as Insertar: zero means NULL, and text that is not a number raises
-        ' before the Try.
-        If CType(codCuenta, Double) = 0 Then
-            codCuenta = "NULL"
-        End If
-
-
         'agregar a sql
         Try
+            ' Same account rule as Insertar: zero means NULL, and text that is not a number
+            ' returns False.
+            If CType(codCuenta, Double) = 0 Then
+                codCuenta = "NULL"
+            End If
 
             'agregar a sql
             sql = ""
