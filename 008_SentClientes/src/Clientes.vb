@@ -64,12 +64,6 @@ Public Class Clientes
         ' key on success.
         cod = sentFuncion.MaximoMas1("codcliente", "Clientes", cnn)
 
-        ' This check runs before the Try, so a codplancuenta that CDbl cannot convert throws
-        ' straight to the caller.
-        If CDbl(codplancuenta) = 0 Then
-            codplancuenta = "NULL"
-        End If
-
         ' FECGRA gets the current time as text. CStr formats it with the thread's current culture,
         ' not with formato.
         b = DateTime.Parse(Now, formato)
@@ -81,13 +75,17 @@ Public Class Clientes
         cmd.Connection = cnn
         cmd.Transaction = myTrans
 
-        ' A blank porcentaje becomes "0", so the parameter carries a number instead of an empty
-        ' string. A Nothing porcentaje throws here, outside the Try.
-        If porcentaje.Trim = "" Then
-            porcentaje = 0
-        End If
-
         Try
+            ' A codplancuenta that CDbl cannot convert fails here: the error is shown and 0 returned.
+            If CDbl(codplancuenta) = 0 Then
+                codplancuenta = "NULL"
+            End If
+
+            ' A blank porcentaje becomes "0", so the parameter carries a number instead of an empty
+            ' string. A Nothing porcentaje fails here as well.
+            If porcentaje.Trim = "" Then
+                porcentaje = 0
+            End If
 
             sql = ""
             sql = "INSERT INTO clientes(" & _
@@ -271,18 +269,17 @@ Public Class Clientes
         cmd.Connection = cnn
         cmd.Transaction = myTrans
 
-        ' A plan-account code of 0 becomes the literal NULL. It is spliced unquoted into the
-        ' UPDATE, so the column is cleared instead of set to 0.
-        If CDbl(codplancuenta) = 0 Then
-            codplancuenta = "NULL"
-        End If
-
-        ' A blank percentage is stored as 0, the same rule as in Insertar.
-        If porcentaje.Trim = "" Then
-            porcentaje = 0
-        End If
-
         Try
+            ' A plan-account code of 0 becomes the literal NULL. It is spliced unquoted into the
+            ' UPDATE, so the column is cleared instead of set to 0.
+            If CDbl(codplancuenta) = 0 Then
+                codplancuenta = "NULL"
+            End If
+
+            ' A blank percentage is stored as 0, the same rule as in Insertar.
+            If porcentaje.Trim = "" Then
+                porcentaje = 0
+            End If
 
             sql = ""
             sql = "UPDATE CLIENTES SET " & _
