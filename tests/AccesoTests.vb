@@ -59,5 +59,26 @@ Public Class AccesoTests
         Assert.AreEqual(BaseDeDatos.Ejecutar("SELECT FORMATOCUENTA FROM CONFIGURACION WHERE CODEMPRESA = 1"), Principal.FORMATOCUENTA)
         Assert.AreEqual(BaseDeDatos.Ejecutar("SELECT COLOR1 FROM CONFIGURACION WHERE CODEMPRESA = 1"), Principal.CONCOLOR1)
         Assert.AreEqual(BaseDeDatos.Ejecutar("SELECT TAMANO1 FROM CONFIGURACION WHERE CODEMPRESA = 1"), Principal.TAMANO1)
+
+        ' Columns left empty do not keep the later ones from being read.
+        BaseDeDatos.Ejecutar("INSERT INTO CONFIGURACION (CODEMPRESA, FORMATOCUENTA, COLOR1) VALUES (97, '#.##', '1,2,3')")
+        Principal.EmpCodigo = 97
+        Principal.CargarConfiguraciones()
+        Assert.AreEqual("", Principal.MONEDA1)
+        Assert.AreEqual("#.##", Principal.FORMATOCUENTA)
+        Assert.AreEqual("1,2,3", Principal.CONCOLOR1)
+
+        ' Settings that cannot be read at all are not passed over in silence.
+        Dim Avisado As Boolean = False
+        Using Reloj As New Timer With {.Interval = 50}
+            AddHandler Reloj.Tick, Sub()
+                                       For Each Dialogo As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                           If Dialogo.Modal Then Avisado = True : Dialogo.DialogResult = DialogResult.OK
+                                       Next
+                                   End Sub
+            Reloj.Start()
+            BaseDeDatos.ConConect("Data Source=127.0.0.1,1;Connect Timeout=1", AddressOf Principal.CargarConfiguraciones)
+        End Using
+        Assert.IsTrue(Avisado)
     End Sub
 End Class

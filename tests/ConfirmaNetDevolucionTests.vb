@@ -7,7 +7,8 @@ Imports NUnit.Framework
 ''' filled, Validated is raised as a change of focus raises it, the buttons are clicked, and a timer
 ''' answers the frmMensaje question (and closes the revert's MsgBox). Its rows: codes 9800-9899 in
 ''' both catalogs and notes of 2031 (January import, February missing supplier, March supplier job
-''' with two notes of one customer, April revert, July bad input).
+''' with two notes of one customer, April revert, July bad input, August supplier job for customers
+''' without cedula or RUC).
 ''' </summary>
 <TestFixture, Apartment(System.Threading.ApartmentState.STA)>
 Public Class ConfirmaNetDevolucionTests
@@ -42,6 +43,13 @@ Public Class ConfirmaNetDevolucionTests
         Nota("001-098-0000006", 16, 9804, "20/03/2031")
         Nota("001-098-0000008", 30, 9805, "25/03/2031")
         Nota("001-098-0000007", 30, 9801, "10/07/2031")
+        ' August: customers 9806 and 9807 with a RUC and a blank cedula, 9808 with a cedula and no RUC.
+        Ejecutar("INSERT INTO TELVEZA.dbo.CLIENTES (CODCLIENTE, NUMCLIENTE, NOMBRE, APELLIDO, NUMCEDULA, RUC, CODZONA, DIRECCION, TELEFONO, CELULAR, FAX, EMAIL, WEB, OBSERVACION, CODEMPRESA) VALUES " &
+                 "(9806, 'C9806', 'Cliente', 'C9806', '', '8009806-6', 0, '', '', '', '', '', '', '', 1), (9807, 'C9807', 'Cliente', 'C9807', '', '8009807-7', 0, '', '', '', '', '', '', '', 1), " &
+                 "(9808, 'C9808', 'Cliente', 'C9808', '9808000', NULL, 0, '', '', '', '', '', '', '', 1)")
+        Nota("001-098-0000009", 30, 9806, "10/08/2031")
+        Nota("001-098-0000010", 30, 9807, "11/08/2031")
+        Nota("001-098-0000011", 30, 9808, "12/08/2031")
     End Sub
 
     Private Sub Nota(ByVal Numero As String, ByVal Tipo As Integer, ByVal Cliente As Integer, ByVal Fecha As String)
@@ -174,6 +182,13 @@ Public Class ConfirmaNetDevolucionTests
         ' The import then finds both: the customer without RUC by its cedula.
         Llenar("01/03/2031", "31/03/2031")
         Assert.AreEqual("Se copiaron correctamente  3 notas de creditos de las tiendas", Pulsar(Pantalla.cmdImportar, DialogResult.Yes))
+
+        ' Each customer with only a RUC gets a supplier of its own, and the one without RUC one
+        ' keyed by its cedula.
+        Escribir(Pantalla.TextBox7, "01/08/2031")
+        Escribir(Pantalla.TextBox8, "31/08/2031")
+        Assert.AreEqual("Se actualizaron correctamente los datos", Pulsar(Pantalla.cmdClientes, DialogResult.Yes))
+        Assert.AreEqual(3, Ejecutar("SELECT COUNT(*) FROM PROVEEDOR WHERE RUC IN ('8009806-6', '8009807-7', '9808000')"))
     End Sub
 
     <Test>

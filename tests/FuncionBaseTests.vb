@@ -152,7 +152,9 @@ Public Class FuncionBaseTests
 
     <Test>
     Public Sub MovimientosDelPeriodoYOrigenDelAsiento()
-        BaseDeDatos.Ejecutar("INSERT INTO PROVEEDOR (CODPROVEEDOR, CODEMPRESA, APELLIDO, NOMBRE, RUC) VALUES (9600, 1, 'Zarate', 'Eva', '80096000-1')")
+        ' The supplier has a cedula: one without it hides a customer without RUC from the import
+        ' screen's supplier job (see ConfirmaNetDevolucionTests).
+        BaseDeDatos.Ejecutar("INSERT INTO PROVEEDOR (CODPROVEEDOR, CODEMPRESA, APELLIDO, NOMBRE, NUMCEDULA, RUC) VALUES (9600, 1, 'Zarate', 'Eva', '9600000', '80096000-1')")
         BaseDeDatos.Ejecutar("INSERT INTO CONCOMPRAS (CODCONCOMPRA, CODEMPRESA, CODPROVEEDOR, FECCOMPROBANTE, CODASIENTO) VALUES (9600, 1, 9600, '05/03/2024', 9600)")
         BaseDeDatos.Ejecutar("INSERT INTO CLIENTES (CODCLIENTE, CODEMPRESA, APELLIDO, NOMBRE) VALUES (9600, 1, 'Zarate', 'Luis')")
         BaseDeDatos.Ejecutar("INSERT INTO CONVENTAS (CODCONVENTAS, CODEMPRESA, CODCLIENTE, CODIVA, NUMCOMPROBANTE, FECCOMPROBANTE, CODASIENTO) VALUES (9600, 1, 9600, 1, '9600', '05/03/2024', 9601)")

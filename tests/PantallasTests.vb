@@ -66,4 +66,19 @@ Public Class PantallasTests
             RemoveHandler Application.ThreadException, AddressOf AlFallar
         End Try
     End Sub
+
+    <Test>
+    Public Sub MadreSeAgrandaDesdeLaEsquina()
+        Using Pantalla As New ElnoTro.Madre
+            Pantalla.Show()
+            ' Pressed on the corner grip and moved 5 right and 1 down inside it.
+            Dim Esquina As Label = Pantalla.lblMov1
+            Dim Esperado As New System.Drawing.Size(Esquina.Left + 5, Esquina.Top + 1)
+            Dim Raton As New MouseEventArgs(MouseButtons.Left, 1, 5, 1, 0)
+            For Each Evento As String In {"OnMouseDown", "OnMouseMove"}
+                GetType(Control).GetMethod(Evento, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Esquina, {Raton})
+            Next
+            Assert.AreEqual(Esperado, Pantalla.Size)
+        End Using
+    End Sub
 End Class

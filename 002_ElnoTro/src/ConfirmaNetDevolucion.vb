@@ -1071,7 +1071,7 @@ Partial Public Class ConfirmaNetDevolucion
                                                 '#############################################
                                             End Try
                                         Finally
-
+                                            conx.Close()
                                         End Try
                                     Else
 
@@ -1688,7 +1688,6 @@ Partial Public Class ConfirmaNetDevolucion
             Dim CantFilas As Integer
             '' PROVEEDOR'
 
-            conx = bd1.Abrir()
             Me.Cursor = Cursors.WaitCursor
 
             ' These checks only test for empty text. A date the server cannot cast fails inside
@@ -1718,7 +1717,8 @@ Partial Public Class ConfirmaNetDevolucion
             ' is the cedula when it is not blank; otherwise it is the part of the RUC before '-'.
             ' SUBSTRING from 0 with length CHARINDEX returns CHARINDEX - 1 characters, so
             ' "80012345-6" gives "80012345", and a RUC without '-' gives ''. Rows are grouped by
-            ' that key, so each ID gives one supplier and the other columns take their MAX. GUION
+            ' the cedula and that part of the RUC, so each ID gives one supplier, customers with
+            ' only a RUC included, and the other columns take their MAX. GUION
             ' is the second-to-last character of the RUC, for example "-" in "80012345-6".
             sql__1 = "select MAX(d.CODUSUARIO) as CODUSUARIO , " & vbCrLf & _
                      "  MAx(D.CODEMPRESA) AS CODEMPRESA,  " & vbCrLf & _
@@ -1759,9 +1759,10 @@ Partial Public Class ConfirmaNetDevolucion
                      " Else " & vbCrLf & _
                      " SUBSTRING(RTRIM(LTRIM(RUC)),0,CHARINDEX('-', RTRIM(LTRIM(C.RUC)))) " & vbCrLf & _
                      " END NUMCEDULA FROM PROVEEDOR) " & vbCrLf & _
-                     "  group by NUMCEDULA " & vbCrLf
+                     "  group by NUMCEDULA, SUBSTRING(RTRIM(LTRIM(C.RUC)),0,CHARINDEX('-', RTRIM(LTRIM(C.RUC)))) " & vbCrLf
 
 
+            conx = bd1.Abrir()
             Try
                 comando.Connection = conx
                 comando.CommandText = sql__1
@@ -1792,7 +1793,7 @@ Partial Public Class ConfirmaNetDevolucion
                     End If
                     ' The import finds the supplier by the customer's RUC, or by the cedula when the
                     ' customer has no RUC, so that key is what goes into RUC.
-                    If Not Fila("GUION") = "-" Then
+                    If Not Fila("GUION") & "" = "-" Then
                         GUION = IIf(Trim(Fila("RUC") & "") = "", Fila("NUMCEDULA"), Fila("RUC"))
                     Else
                         GUION = Fila("RUC")
@@ -1827,7 +1828,7 @@ Partial Public Class ConfirmaNetDevolucion
                 Me.Cursor = Cursors.Default
                 Mensaje("Ha ocurrido un error al tratar de actualizar los datos!!")
             Finally
-
+                conx.Close()
             End Try
 
         End If
@@ -2034,7 +2035,7 @@ Partial Public Class ConfirmaNetDevolucion
                 MsgBox("Registros eliminados correctamente", MsgBoxStyle.Exclamation)
 
             Catch ex As Exception
-
+                Me.Cursor = Cursors.Default
                 MsgBox(ex.Message)
             End Try
 

@@ -93,7 +93,7 @@ Public Class Madre
     End Sub
 
     Private Sub Label1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblMov2.MouseMove
-        tamano(e.X.ToString + lblMov1.Location.X, e.Y.ToString + lblMov1.Location.Y)
+        tamano(e.X.ToString + lblMov2.Location.X, e.Y.ToString + lblMov2.Location.Y)
     End Sub
 
     Private Sub Label1_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblMov2.MouseLeave
@@ -101,7 +101,7 @@ Public Class Madre
     End Sub
 
     Private Sub Label2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblMov1.MouseMove
-        tamano(e.X.ToString + lblMov2.Location.X, e.Y.ToString + lblMov2.Location.Y)
+        tamano(e.X.ToString + lblMov1.Location.X, e.Y.ToString + lblMov1.Location.Y)
     End Sub
 
     ''' <summary>

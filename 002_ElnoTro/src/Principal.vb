@@ -109,66 +109,67 @@ Module Principal
     End Sub
     ''' <summary>
     ''' Fills the shared settings from the configuration of company EmpCodigo. With no row every
-    ''' field stays as it was; with several rows the last one wins.
+    ''' field stays as it was; with several rows the last one wins. When the settings cannot be
+    ''' read at all, the error is shown.
     ''' </summary>
     Public Sub CargarConfiguraciones()
         Try
             dr = sentConfiguracion.BuscarConfiguracion(EmpCodigo)
-            ' Any read error, such as a DBNull value that cannot become a String, is swallowed and
-            ' ends the loop, so fields after the failing column keep their earlier values.
+            ' A NULL column is read as an empty string. Any other read error is swallowed and ends
+            ' the loop, so fields after the failing column keep their earlier values.
             Try
                 Do While dr.Read
-                    MONEDA1 = dr.Item("MONEDA1")
-                    MONEDA2 = dr.Item("MONEDA2")
-                    CANDECIMALESIMPORTE = dr.Item("CANDECIMALESIMPORTE")
-                    CANDECIMALESCANTIDAD = dr.Item("CANDECIMALESCANTIDAD")
-                    PRODUCTO1 = dr.Item("PRODUCTO1")
-                    FORMATOFECHA = dr.Item("FORMATOFECHA")
-                    FORMATOCUENTA = dr.Item("FORMATOCUENTA")
-                    PRODUCTO2 = dr.Item("PRODUCTO2")
-                    PRODUCTO3 = dr.Item("PRODUCTO3")
-                    CALCIVA = dr.Item("CALCIVA")
-                    CALCDESC = dr.Item("CALCDESC")
-                    COSTOPP = dr.Item("COSTOPP")
+                    MONEDA1 = dr.Item("MONEDA1") & ""
+                    MONEDA2 = dr.Item("MONEDA2") & ""
+                    CANDECIMALESIMPORTE = dr.Item("CANDECIMALESIMPORTE") & ""
+                    CANDECIMALESCANTIDAD = dr.Item("CANDECIMALESCANTIDAD") & ""
+                    PRODUCTO1 = dr.Item("PRODUCTO1") & ""
+                    FORMATOFECHA = dr.Item("FORMATOFECHA") & ""
+                    FORMATOCUENTA = dr.Item("FORMATOCUENTA") & ""
+                    PRODUCTO2 = dr.Item("PRODUCTO2") & ""
+                    PRODUCTO3 = dr.Item("PRODUCTO3") & ""
+                    CALCIVA = dr.Item("CALCIVA") & ""
+                    CALCDESC = dr.Item("CALCDESC") & ""
+                    COSTOPP = dr.Item("COSTOPP") & ""
                     ' Column names differ from variable names here (COLOR1 into CONCOLOR1,
                     ' NUMDIFCAMPAGO into NUMCUEDIFCAMPAGO), so renaming either side needs the
                     ' other checked.
-                    CONCOLOR1 = dr.Item("COLOR1")
-                    CONCOLOR2 = dr.Item("COLOR2")
-                    CONCOLOR3 = dr.Item("COLOR3")
-                    CONCOLOR4 = dr.Item("COLOR4")
-                    CONCOLOR5 = dr.Item("COLOR5")
-                    CONCOLOR6 = dr.Item("COLOR6")
-                    CONCOLOR7 = dr.Item("COLOR7")
-                    CONCOLOR8 = dr.Item("COLOR8")
-                    CONCOLOR9 = dr.Item("COLOR9")
-                    CONCOLOR10 = dr.Item("COLOR10")
-                    TAMANO1 = dr.Item("TAMANO1")
-                    TAMANO2 = dr.Item("TAMANO2")
-                    TAMANO3 = dr.Item("TAMANO3")
-                    TAMANO4 = dr.Item("TAMANO4")
-                    TAMANO5 = dr.Item("TAMANO5")
-                    TAMANO6 = dr.Item("TAMANO6")
-                    CONCOMPRAS = dr.Item("CONCOMPRAS")
-                    CONVENTAS = dr.Item("CONVENTAS")
-                    CONCAJA = dr.Item("CONCAJA")
-                    CONCOBROS = dr.Item("CONCOBROS")
-                    CONPAGOS = dr.Item("CONPAGOS")
-                    CONBANCOS = dr.Item("CONBANCOS")
-                    CONDEVO = dr.Item("CONDEVO")
-                    CONTRANSFER = dr.Item("CONTRANSFER")
-                    CONAJUSTE = dr.Item("CONAJUSTE")
-                    CONTARJE = dr.Item("CONTARJE")
-                    CONNDEBITO = dr.Item("CONNDEBITO")
-                    CONNCREDITO = dr.Item("CONNCREDITO")
-                    CONRETENPRO = dr.Item("CONRETENPRO")
-                    CONRETENCLI = dr.Item("CONRETENCLI")
-                    CUEDIFCAMPAGO = dr.Item("CUEDIFCAMPAGO")
-                    CUEDIFCAMCOBRO = dr.Item("CUEDIFCAMCOBRO")
-                    NUMCUEDIFCAMPAGO = dr.Item("NUMDIFCAMPAGO")
-                    NUMCUEDIFCAMCOBRO = dr.Item("NUMDIFCAMCOBRO")
-                    DESCUEDIFCAMPAGO = dr.Item("DESDIFCAMPAGO")
-                    DESCUEDIFCAMCOBRO = dr.Item("DESDIFCAMCOBRO")
+                    CONCOLOR1 = dr.Item("COLOR1") & ""
+                    CONCOLOR2 = dr.Item("COLOR2") & ""
+                    CONCOLOR3 = dr.Item("COLOR3") & ""
+                    CONCOLOR4 = dr.Item("COLOR4") & ""
+                    CONCOLOR5 = dr.Item("COLOR5") & ""
+                    CONCOLOR6 = dr.Item("COLOR6") & ""
+                    CONCOLOR7 = dr.Item("COLOR7") & ""
+                    CONCOLOR8 = dr.Item("COLOR8") & ""
+                    CONCOLOR9 = dr.Item("COLOR9") & ""
+                    CONCOLOR10 = dr.Item("COLOR10") & ""
+                    TAMANO1 = dr.Item("TAMANO1") & ""
+                    TAMANO2 = dr.Item("TAMANO2") & ""
+                    TAMANO3 = dr.Item("TAMANO3") & ""
+                    TAMANO4 = dr.Item("TAMANO4") & ""
+                    TAMANO5 = dr.Item("TAMANO5") & ""
+                    TAMANO6 = dr.Item("TAMANO6") & ""
+                    CONCOMPRAS = dr.Item("CONCOMPRAS") & ""
+                    CONVENTAS = dr.Item("CONVENTAS") & ""
+                    CONCAJA = dr.Item("CONCAJA") & ""
+                    CONCOBROS = dr.Item("CONCOBROS") & ""
+                    CONPAGOS = dr.Item("CONPAGOS") & ""
+                    CONBANCOS = dr.Item("CONBANCOS") & ""
+                    CONDEVO = dr.Item("CONDEVO") & ""
+                    CONTRANSFER = dr.Item("CONTRANSFER") & ""
+                    CONAJUSTE = dr.Item("CONAJUSTE") & ""
+                    CONTARJE = dr.Item("CONTARJE") & ""
+                    CONNDEBITO = dr.Item("CONNDEBITO") & ""
+                    CONNCREDITO = dr.Item("CONNCREDITO") & ""
+                    CONRETENPRO = dr.Item("CONRETENPRO") & ""
+                    CONRETENCLI = dr.Item("CONRETENCLI") & ""
+                    CUEDIFCAMPAGO = dr.Item("CUEDIFCAMPAGO") & ""
+                    CUEDIFCAMCOBRO = dr.Item("CUEDIFCAMCOBRO") & ""
+                    NUMCUEDIFCAMPAGO = dr.Item("NUMDIFCAMPAGO") & ""
+                    NUMCUEDIFCAMCOBRO = dr.Item("NUMDIFCAMCOBRO") & ""
+                    DESCUEDIFCAMPAGO = dr.Item("DESDIFCAMPAGO") & ""
+                    DESCUEDIFCAMCOBRO = dr.Item("DESDIFCAMCOBRO") & ""
 
                     
                 Loop
@@ -178,7 +179,8 @@ Module Principal
                 ' itself throws, the outer Catch takes it and this is never reached.
                 dr.Close()
             End Try
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Sub

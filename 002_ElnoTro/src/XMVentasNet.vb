@@ -591,9 +591,9 @@ Public Class XMVentasNet
                 objFSO = CreateObject("Scripting.FileSystemObject")
                 FSO = CreateObject("Scripting.FileSystemObject")
                 ' Every export starts from the template in Dirtemporal1, so EXP holds only this
-                ' run's rows. File.Delete does nothing when the target is absent. File.Copy throws
-                ' if only the target exists, and when neither file exists EXP is left as it is.
-                If FSO.FileExists(Dirtemporal & "\EXP.DBF") = True Or FSO.FileExists(Dirtemporal1 & "\EXP.DBF") Then
+                ' run's rows. File.Delete does nothing when the target is absent. Without the
+                ' template EXP is left as it is.
+                If FSO.FileExists(Dirtemporal1 & "\EXP.DBF") Then
                     File.Delete(Dirtemporal & "\EXP.DBF")
                     File.Copy(Dirtemporal1 & "\EXP.DBF", Dirtemporal & "\exp.dbf", True)
                 End If
@@ -627,8 +627,8 @@ Public Class XMVentasNet
                 aReader.Close()
             End Try
         Finally
+            aConnection.Close()
         End Try
-        aConnection.Close()
         Mensaje("Termino proceso de Exportar Datos")
 
     End Sub
@@ -647,8 +647,11 @@ Public Class XMVentasNet
 
         Dim aCommand As OdbcCommand = New OdbcCommand(aStrSQL, aConnection)
         aConnection.Open()
-        aCommand.ExecuteNonQuery()
-        aConnection.Close()
+        Try
+            aCommand.ExecuteNonQuery()
+        Finally
+            aConnection.Close()
+        End Try
     End Sub
 
     Public Sub borrardbf()
@@ -838,7 +841,6 @@ Public Class XMVentasNet
                             Principal.dsImportar.Tables("Detalle").Rows.Add(varFilaNueva)
 
                         Else
-                            holi = 0 'signidfica que ya existe ese numero
                             Mensaje("ya existe")
                         End If
 
@@ -848,8 +850,8 @@ Public Class XMVentasNet
                 aReader.Close()
             End Try
         Finally
+            aConnection.Close()
         End Try
-        aConnection.Close()
 
         ' Keys are numbered consecutively from these two starting values, one per Detalle row.
         ' Nothing here reserves them, so another insert into CONVENTAS between Maximo and the
@@ -944,6 +946,8 @@ Public Class XMVentasNet
                 Mensaje("Proceso de Importacion Concluyo satisfactoriamente")
             Catch ex As Exception
                 MsgBox(ex.ToString)
+            Finally
+                conBd.Close()
             End Try
         Else
 
