@@ -184,7 +184,8 @@ Public Class ConfirmaNetDevolucionTests
         Assert.AreEqual("Se copiaron correctamente  3 notas de creditos de las tiendas", Pulsar(Pantalla.cmdImportar, DialogResult.Yes))
 
         ' Each customer with only a RUC gets a supplier of its own, and the one without RUC one
-        ' keyed by its cedula.
+        ' keyed by its cedula, also beside a supplier that has only a RUC.
+        Ejecutar("INSERT INTO PROVEEDOR (CODPROVEEDOR, CODEMPRESA, NUMPROVEEDOR, NUMCEDULA, RUC) VALUES (9899, 1, 'P9899 NC', '', '80098990-9')")
         Escribir(Pantalla.TextBox7, "01/08/2031")
         Escribir(Pantalla.TextBox8, "31/08/2031")
         Assert.AreEqual("Se actualizaron correctamente los datos", Pulsar(Pantalla.cmdClientes, DialogResult.Yes))

@@ -1757,7 +1757,7 @@ Partial Public Class ConfirmaNetDevolucion
                      " WHEN LEN(RTRIM(LTRIM(NUMCEDULA))) > 0 THEN " & vbCrLf & _
                      " RTrim(LTrim(NUMCEDULA)) " & vbCrLf & _
                      " Else " & vbCrLf & _
-                     " SUBSTRING(RTRIM(LTRIM(RUC)),0,CHARINDEX('-', RTRIM(LTRIM(C.RUC)))) " & vbCrLf & _
+                     " SUBSTRING(RTRIM(LTRIM(RUC)),0,CHARINDEX('-', RTRIM(LTRIM(RUC)))) " & vbCrLf & _
                      " END NUMCEDULA FROM PROVEEDOR) " & vbCrLf & _
                      "  group by NUMCEDULA, SUBSTRING(RTRIM(LTRIM(C.RUC)),0,CHARINDEX('-', RTRIM(LTRIM(C.RUC)))) " & vbCrLf
 
