@@ -24,8 +24,8 @@ Public Class ABD
         End If
         Return cnn
     End Function
-    Public Sub Cerrar(ByRef a As SqlConnection)
-        a.Close()
+    Public Sub Cerrar(ByRef conexion As SqlConnection)
+        conexion.Close()
     End Sub
 
     Public Sub Leer()
@@ -33,8 +33,7 @@ Public Class ABD
         Dim assemblyInstance As [Assembly] = [Assembly].GetExecutingAssembly()
         Dim inf As FileInfo
         Dim Ruta As String = assemblyInstance.Location
-        Dim rut As String = Ruta
-        rut = Path.GetDirectoryName(Ruta)
+        Dim rut As String = Path.GetDirectoryName(Ruta)
 
         ' Total.xml is looked up beside the executing assembly, not in the working directory.
         inf = New FileInfo(rut & "\Total.xml")
@@ -56,8 +55,7 @@ Public Class ABD
         Dim assemblyInstance As [Assembly] = [Assembly].GetExecutingAssembly()
         Dim inf As FileInfo
         Dim Ruta As String = assemblyInstance.Location
-        Dim rut As String = Ruta
-        rut = Path.GetDirectoryName(Ruta)
+        Dim rut As String = Path.GetDirectoryName(Ruta)
 
         inf = New FileInfo(rut & "\Total.xml")
         Dim reg As New Xml.XmlDocument
