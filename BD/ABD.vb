@@ -13,10 +13,9 @@ Public Class ABD
         ' Reloads Conect and the stored Total on every call, so Grabar counts up from the value
         ' currently in the file.
         Leer()
-        ' State 0 is Closed; Grabar runs only when this call opens the connection.
-        If cnn.State = 0 Then
-            Dim cad As String = Conect
-            cnn.ConnectionString = cad
+        ' Grabar runs only when this call opens the connection.
+        If cnn.State = ConnectionState.Closed Then
+            cnn.ConnectionString = Conect
             cnn.Open()
             Grabar()
         End If
@@ -25,7 +24,7 @@ Public Class ABD
     Public Sub Abrir(ByRef sqlc As SqlConnection)
         ' Uses Conect as last loaded, because this overload never calls Leer, and its opens are
         ' not counted.
-        If sqlc.State = 0 Then
+        If sqlc.State = ConnectionState.Closed Then
             sqlc.ConnectionString = Conect
             sqlc.Open()
         End If
