@@ -6,7 +6,7 @@ Public Class Proveedor
     'Creacion de plobales
     Private sql As String
     Private ser As New BD_Ventas.ABD
-    Private max As New Funcion.Funcion
+    Private sentFuncion As New Funcion.Funcion
     Private cmd As SqlClient.SqlCommand
     Private ds As DataSet
     Private dr As SqlDataReader
@@ -38,7 +38,7 @@ Public Class Proveedor
         cnn = New SqlConnection
         cnn = ser.Abrir()
 
-        codProveedor = max.MaximoMas1("CODPROVEEDOR", "PROVEEDOR", cnn)
+        codProveedor = sentFuncion.MaximoMas1("CODPROVEEDOR", "PROVEEDOR", cnn)
 
         ' A result of 0 from MaximoMas1 is turned into 1, so no supplier is stored with code 0.
         If (codProveedor = 0) Then
