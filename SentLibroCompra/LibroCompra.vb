@@ -240,13 +240,8 @@ Public Class LibroCompra
 
         Try
 
-            Dim importe_IVA As String = 0
-            Dim liva As String = 0
-
-            importe_IVA = importe
-            liva = impuesto
-            importe_IVA = importe_IVA.Replace(",", ".")
-            liva = liva.Replace(",", ".")
+            Dim importe_IVA As String = importe.Replace(",", ".")
+            Dim impuesto_IVA As String = impuesto.Replace(",", ".")
 
             'MAGIC IVA
             'inicio magico del IVA **************************************************
@@ -257,7 +252,7 @@ Public Class LibroCompra
 
             End If
             cmd.Parameters.AddWithValue("@MIVA_IMPORTE", importe_IVA)
-            cmd.Parameters.AddWithValue("@MIVA_IMPUESTO", liva)
+            cmd.Parameters.AddWithValue("@MIVA_IMPUESTO", impuesto_IVA)
             cmd.Parameters.AddWithValue("@MIVA_CODCONCOMPRA", If(Codigo_ConCompras, ""))
             cmd.CommandText = sql
             cmd.ExecuteNonQuery()
