@@ -39,7 +39,6 @@ Public Class Funcion
         If VerifTab Then
             'No exite la estructura
             mIva = New DataTable("IVA")
-            mIva = New DataTable("IVA")
             Dim dcCodigo As New DataColumn("Codigo", GetType(Integer))
             mIva.Columns.Add(dcCodigo)
             Dim dcNumIva As New DataColumn("NumIVA", GetType(String))
@@ -233,9 +232,9 @@ Public Class Funcion
         End Try
     End Function
 
-    Public Function FechaEnPeriodo(ByVal Fecha_A_Analizar As String, ByVal Codgio_Empresa As Long) As Boolean
-        Dim Fecha_Inicio As Date = Periodo_Fecha_Inicio(Codgio_Empresa)
-        Dim Fecha_Fin As Date = Periodo_Fecha_Fin(Codgio_Empresa)
+    Public Function FechaEnPeriodo(ByVal Fecha_A_Analizar As String, ByVal Codigo_Empresa As Long) As Boolean
+        Dim Fecha_Inicio As Date = Periodo_Fecha_Inicio(Codigo_Empresa)
+        Dim Fecha_Fin As Date = Periodo_Fecha_Fin(Codigo_Empresa)
 
         If Fecha_A_Analizar = "0" Then
             Return False
@@ -250,7 +249,6 @@ Public Class Funcion
     End Function
 
     Public Function MaximoMas1(ByVal nombre_campo As String, ByVal nombre_tabla As String, ByVal numcnn As SqlClient.SqlConnection) As Long
-        Dim devolver As Long
         Dim var As Long = 1
         sql = ""
         sql = "SELECT MAX(" & nombre_campo & ") AS maximo FROM " & nombre_tabla & ""
@@ -260,8 +258,7 @@ Public Class Funcion
             Try
                 dr.Read()
                 var = (dr.Item("maximo") + 1)
-                devolver = var
-                Return devolver
+                Return var
             Catch
                 Return var
             Finally
@@ -544,8 +541,8 @@ Public Class Funcion
 
     Function BuscarMovimientoCompra(ByVal Codigo_De_Empresa As Long, ByVal Orden As Integer, Optional ByVal Nombre_Campo_Codigo As String = "", Optional ByVal Nombre_Campo_NumCodigo As String = "", Optional ByVal Nombre_Campo_Descripcion As String = "", Optional ByVal Nombre_Campo_Order As String = "", Optional ByVal Nombre_Tabla As String = "", Optional ByVal Nombre_Campo_Empresa As String = "", Optional ByVal MIVA As Boolean = False, Optional ByVal MCUENTAS As Boolean = False) As SqlClient.SqlDataReader
         ser = New BD.ABD
-        Dim NNN As New SqlClient.SqlConnection
-        NNN = ser.Abrir
+        Dim Conexion As New SqlClient.SqlConnection
+        Conexion = ser.Abrir
         sql = ""
         Dim Periodo_Inicio As String = Periodo_Fecha_Inicio(Codigo_De_Empresa)
         Dim Periodo_Fin As String = Periodo_Fecha_Fin(Codigo_De_Empresa)
@@ -647,7 +644,7 @@ Public Class Funcion
 
 
         Try
-            cmd = New SqlClient.SqlCommand(sql, NNN)
+            cmd = New SqlClient.SqlCommand(sql, Conexion)
             dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             Return dr
         Finally
@@ -657,8 +654,8 @@ Public Class Funcion
 
     Function BuscarMovimientoVenta(ByVal Codigo_De_Empresa As Long, ByVal Orden As Integer, Optional ByVal Nombre_Campo_Codigo As String = "", Optional ByVal Nombre_Campo_NumCodigo As String = "", Optional ByVal Nombre_Campo_Descripcion As String = "", Optional ByVal Nombre_Campo_Order As String = "", Optional ByVal Nombre_Tabla As String = "", Optional ByVal Nombre_Campo_Empresa As String = "", Optional ByVal MIVA As Boolean = False) As SqlClient.SqlDataReader
         ser = New BD.ABD
-        Dim NNN As New SqlClient.SqlConnection
-        NNN = ser.Abrir
+        Dim Conexion As New SqlClient.SqlConnection
+        Conexion = ser.Abrir
         sql = ""
         Dim Periodo_Inicio As String = Periodo_Fecha_Inicio(Codigo_De_Empresa)
         Dim Periodo_Fin As String = Periodo_Fecha_Fin(Codigo_De_Empresa)
@@ -732,7 +729,7 @@ Public Class Funcion
         End If
 
         Try
-            cmd = New SqlClient.SqlCommand(sql, NNN)
+            cmd = New SqlClient.SqlCommand(sql, Conexion)
             dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             Return dr
         Finally
@@ -1853,7 +1850,6 @@ Public Class Funcion
     End Function
 
     Function CargarBuscadorGrilla(ByVal nombre_tabla As String, ByVal nombre_codigo As String, ByVal nombre_numcodigo As String, ByVal nombre_descripcion As String, ByVal EmpCodigo As String, ByVal Orden As Integer, Optional ByVal sentencia_where As String = "", Optional ByVal groupby As String = "", Optional ByVal having As String = "", Optional ByVal ordenby As String = "", Optional ByVal Campo1 As String = "", Optional ByVal Campo2 As String = "", Optional ByVal Campo3 As String = "", Optional ByVal Campo4 As String = "") As DataTable
-        Dim dt1 As DataTable
         Try
             dt = New DataTable
             ser = New BD.ABD
@@ -1904,8 +1900,7 @@ Public Class Funcion
             End Select
             da = New SqlClient.SqlDataAdapter(sql, cnn)
             da.Fill(dt)
-            dt1 = dt
-            Return dt1
+            Return dt
         Catch err As Exception
             MsgBox(err.ToString)
             Exit Function
