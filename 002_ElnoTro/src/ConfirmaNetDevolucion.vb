@@ -586,7 +586,7 @@ Partial Public Class ConfirmaNetDevolucion
         Dim tam1, tam2, tam3, tam4 As Single
 
         '' obtener los valores del registro predeterminado
-        Dim sentfunc___1 As New Funcion.Funcion
+        Dim sentfunc As New Funcion.Funcion
         ' 0.25 is added to each base size, so a size of 8 gives 8.25 points, the size the designer
         ' uses.
         tam1 = Principal.TAMANO1 + 0.25
@@ -606,24 +606,24 @@ Partial Public Class ConfirmaNetDevolucion
                 otroControl.Font = New Drawing.Font("Microsoft Sans Serif", tam1, FontStyle.Regular, GraphicsUnit.Point, 0)
                 ' The configured colour is split into its red, green and blue parts to build the
                 ' colour.
-                otroControl.ForeColor = Drawing.Color.FromArgb(sentfunc___1.ColorRed(Principal.CONCOLOR1), sentfunc___1.ColorGreen(Principal.CONCOLOR1), sentfunc___1.ColorBlue(Principal.CONCOLOR1))
+                otroControl.ForeColor = Drawing.Color.FromArgb(sentfunc.ColorRed(Principal.CONCOLOR1), sentfunc.ColorGreen(Principal.CONCOLOR1), sentfunc.ColorBlue(Principal.CONCOLOR1))
             End If
 
             If (otroControl.GetType.Name = "Label") Or (otroControl.GetType.Name = "GroupBox") Then
                 '' Cambiar el tipo de letra de las etiquetas.
                 otroControl.Font = New Drawing.Font("Microsoft Sans Serif", tam2, FontStyle.Regular, GraphicsUnit.Point, 0)
-                otroControl.ForeColor = Drawing.Color.FromArgb(sentfunc___1.ColorRed(Principal.CONCOLOR2), sentfunc___1.ColorGreen(Principal.CONCOLOR2), sentfunc___1.ColorBlue(Principal.CONCOLOR2))
+                otroControl.ForeColor = Drawing.Color.FromArgb(sentfunc.ColorRed(Principal.CONCOLOR2), sentfunc.ColorGreen(Principal.CONCOLOR2), sentfunc.ColorBlue(Principal.CONCOLOR2))
             End If
 
             If (otroControl.GetType.Name = "CheckBox") Then
                 '' Cambiar el tipo de letra de las etiquetas.
                 otroControl.Font = New Drawing.Font("Microsoft Sans Serif", tam1, FontStyle.Regular, GraphicsUnit.Point, 0)
-                otroControl.ForeColor = Drawing.Color.FromArgb(sentfunc___1.ColorRed(Principal.CONCOLOR4), sentfunc___1.ColorGreen(Principal.CONCOLOR4), sentfunc___1.ColorBlue(Principal.CONCOLOR4))
+                otroControl.ForeColor = Drawing.Color.FromArgb(sentfunc.ColorRed(Principal.CONCOLOR4), sentfunc.ColorGreen(Principal.CONCOLOR4), sentfunc.ColorBlue(Principal.CONCOLOR4))
             End If
 
             If (otroControl.GetType.Name = "Button") Then
                 otroControl.Font = New Drawing.Font("Microsoft Sans Serif", tam3, FontStyle.Regular, GraphicsUnit.Point, 0)
-                otroControl.ForeColor = Drawing.Color.FromArgb(sentfunc___1.ColorRed(Principal.CONCOLOR3), sentfunc___1.ColorGreen(Principal.CONCOLOR3), sentfunc___1.ColorBlue(Principal.CONCOLOR3))
+                otroControl.ForeColor = Drawing.Color.FromArgb(sentfunc.ColorRed(Principal.CONCOLOR3), sentfunc.ColorGreen(Principal.CONCOLOR3), sentfunc.ColorBlue(Principal.CONCOLOR3))
             End If
 
 
@@ -652,11 +652,11 @@ Partial Public Class ConfirmaNetDevolucion
     ''' that field is left unchanged.
     ''' </summary>
     Public Sub buscar_tabla(ByVal nombre_tabla As String, ByVal campo_para_busqueda As String, ByVal nombre_campo_codigo As String, ByVal nombre_campo_numcodigo As String)
-        Dim Busca__ As String = campo_para_busqueda 'El campo que deseo buscar
+        Dim Busca As String = campo_para_busqueda 'El campo que deseo buscar
         Dim buscar1 As New Buscar
         Dim buscar2 As New Funcion.Funcion
         buscar1.Text = nombre_tabla
-        buscar1.Cargar_Datos(buscar2.Buscar(nombre_campo_codigo, nombre_campo_numcodigo, Busca__, nombre_tabla, EmpCodigo, 1, ""))
+        buscar1.Cargar_Datos(buscar2.Buscar(nombre_campo_codigo, nombre_campo_numcodigo, Busca, nombre_tabla, EmpCodigo, 1, ""))
         buscar1.ShowDialog()
         If buscar1.DialogResult = DialogResult.OK Then
             Dim Devolver As Parametros = buscar1.ResultadoBusqueda
@@ -879,7 +879,7 @@ Partial Public Class ConfirmaNetDevolucion
                                     Mensaje("Debe cargar una cuenta contable para el Haber")
                                     TxtConta2.Focus()
                                 Else
-                                    ' This must run before sql__1 is built, because condicion is
+                                    ' This must run before sql is built, because condicion is
                                     ' concatenated into the query text.
                                     ArmarCondicion()
                                     If Me.CheckBox1.Checked = True Then
@@ -904,14 +904,14 @@ Partial Public Class ConfirmaNetDevolucion
 
 
                                         conx = bd1.Abrir()
-                                        Dim rs__1 As SqlDataReader
-                                        Dim sql__1 As String = ""
+                                        Dim rs As SqlDataReader
+                                        Dim sql As String = ""
                                         ' Nothing in a Long is 0, so counting starts at zero.
                                         Dim contador As Long = Nothing
 
 
                                         '### Selecc para saber si hay comprobante cargado ###
-                                        sql__1 = " " & vbCrLf & _
+                                        sql = " " & vbCrLf & _
                                                     " SELECT TC.NUMTIPOCOMPRO AS NUMTIPOCOMPRO," & vbCrLf & _
                                                     " D.CODSUCURSAL AS CODSUCURSAL, " & vbCrLf & _
                                                     " S.NUMSUCURSAL AS NUMSUCURSAL, " & vbCrLf & _
@@ -967,7 +967,7 @@ Partial Public Class ConfirmaNetDevolucion
                                         ' midnight, so a return on that last day with a later time
                                         ' of day falls outside.
                                         Try
-                                            comando = New SqlCommand(sql__1, conx)
+                                            comando = New SqlCommand(sql, conx)
                                             ' The dates go to the server as plain strings and CAST
                                             ' turns them into datetime there. The server session's
                                             ' date format decides how dd/MM/yyyy is read, not the
@@ -982,7 +982,7 @@ Partial Public Class ConfirmaNetDevolucion
                                             ' This reader keeps conx busy until the Finally closes
                                             ' it, so nothing inside the loop may run another
                                             ' command on conx.
-                                            rs__1 = comando.ExecuteReader()
+                                            rs = comando.ExecuteReader()
                                             Dim codCTACONTA As String
                                             Dim LibroCompras As SentLibroCompra.LibroCompra
                                             Dim numcuentaiva As Long
@@ -991,16 +991,16 @@ Partial Public Class ConfirmaNetDevolucion
                                                 ' This is the company's IVA Haber account, read once
                                                 ' and passed to every insert.
                                                 numcuentaiva = sentFuncion.Descripcion_Tabla("CUENTAIVAHABER", "CONPARAMETRO", "CODEMPRESA", EmpCodigo, EmpCodigo)
-                                                Do While rs__1.Read
+                                                Do While rs.Read
                                                     ' The sales type number is mapped to the local
                                                     ' CODCOMPROBANTE through TIPOCOMPROBANTE.
-                                                    codCTACONTA = sentFuncion.Descripcion_Tabla("CODCOMPROBANTE", "TIPOCOMPROBANTE", "NUMTIPOCOMPRO", rs__1("NUMTIPOCOMPRO"), 1)
+                                                    codCTACONTA = sentFuncion.Descripcion_Tabla("CODCOMPROBANTE", "TIPOCOMPROBANTE", "NUMTIPOCOMPRO", rs("NUMTIPOCOMPRO"), 1)
 
                                                     ' A credit note already in the purchase ledger for
                                                     ' the same type, number, company and date range is
                                                     ' skipped and not counted. Running the same range
                                                     ' again therefore only adds the new ones.
-                                                    If LibroCompras.Existe_ComprobanteCOPIA(codCTACONTA, rs__1("NUMCOMPROBANTE"), EmpCodigo, TextBox7.Text, TextBox8.Text) > 0 Then
+                                                    If LibroCompras.Existe_ComprobanteCOPIA(codCTACONTA, rs("NUMCOMPROBANTE"), EmpCodigo, TextBox7.Text, TextBox8.Text) > 0 Then
 
                                                         Continue Do
 
@@ -1008,8 +1008,8 @@ Partial Public Class ConfirmaNetDevolucion
                                                         ' The supplier is matched on PROVEEDOR.RUC against
                                                         ' NUMCEDULA, which holds the RUC or cedula chosen by
                                                         ' the query. "0" means no supplier was found.
-                                                        If sentFuncion.Descripcion_Tabla("CODPROVEEDOR", "PROVEEDOR", "RUC", rs__1("NUMCEDULA"), EmpCodigo) <> "0" Then
-                                                            codPROVEEDOR = sentFuncion.Descripcion_Tabla("CODPROVEEDOR", "PROVEEDOR", "RUC", rs__1("NUMCEDULA"), EmpCodigo)
+                                                        If sentFuncion.Descripcion_Tabla("CODPROVEEDOR", "PROVEEDOR", "RUC", rs("NUMCEDULA"), EmpCodigo) <> "0" Then
+                                                            codPROVEEDOR = sentFuncion.Descripcion_Tabla("CODPROVEEDOR", "PROVEEDOR", "RUC", rs("NUMCEDULA"), EmpCodigo)
                                                             ' Every imported row is booked under the current
                                                             ' branch, SucCodigo, not under the branch of the
                                                             ' credit note.
@@ -1030,7 +1030,7 @@ Partial Public Class ConfirmaNetDevolucion
                                                         ' argument: 0 when ESTADO is 0 and 1 for any other
                                                         ' value. The query already turns a NULL ESTADO into
                                                         ' 0.
-                                                        If rs__1("ESTADO") = 0 Then
+                                                        If rs("ESTADO") = 0 Then
 
 
                                                             ' The argument order is Haber account
@@ -1039,9 +1039,9 @@ Partial Public Class ConfirmaNetDevolucion
                                                             ' TextBox1.Tag is the cost centre code. TIPOIVA
                                                             ' comes from the query, where it is always 0, and
                                                             ' not from the radio buttons.
-                                                            LibroCompras.Insertar(UsuCodigo, EmpCodigo, codCTACONTA, CODSUCURSAL, rs__1("codmoneda"), codPROVEEDOR, TxtConta2.Tag, TextBox5.Text.Trim, TxtConta1.Tag, TextBox4.Text.Trim, numcuentaiva, rs__1("NUMCOMPROBANTE"), rs__1("FECCOMPROBANTE"), rs__1("TIPOIVA"), rs__1("IMPORTEEXENTA"), 0, rs__1("IMPORTEGRABADA"), rs__1("IMPORTEIVA"), rs__1("COTIZACION1"), rs__1("COTIZACION2"), rs__1("IMPORTEBASEIMPO"), TextBox1.Tag, 0, 0, 1, nogenerar, rs__1("CODTIPOGASTODET"), rs__1("NROTIMBRADO"), rs__1("LOCALES"), rs__1("CANTCUOTAS"), rs__1("NUMCOMPROBANTEASOC"), rs__1("NROTIMBRADOASOC"), rs__1("IMPUTAIVA"), rs__1("IMPUTAIRE"), rs__1("IMPUTAIRP_RSP"), rs__1("NOIMPUTA"), 0)
+                                                            LibroCompras.Insertar(UsuCodigo, EmpCodigo, codCTACONTA, CODSUCURSAL, rs("codmoneda"), codPROVEEDOR, TxtConta2.Tag, TextBox5.Text.Trim, TxtConta1.Tag, TextBox4.Text.Trim, numcuentaiva, rs("NUMCOMPROBANTE"), rs("FECCOMPROBANTE"), rs("TIPOIVA"), rs("IMPORTEEXENTA"), 0, rs("IMPORTEGRABADA"), rs("IMPORTEIVA"), rs("COTIZACION1"), rs("COTIZACION2"), rs("IMPORTEBASEIMPO"), TextBox1.Tag, 0, 0, 1, nogenerar, rs("CODTIPOGASTODET"), rs("NROTIMBRADO"), rs("LOCALES"), rs("CANTCUOTAS"), rs("NUMCOMPROBANTEASOC"), rs("NROTIMBRADOASOC"), rs("IMPUTAIVA"), rs("IMPUTAIRE"), rs("IMPUTAIRP_RSP"), rs("NOIMPUTA"), 0)
                                                         Else
-                                                            LibroCompras.Insertar(UsuCodigo, EmpCodigo, codCTACONTA, CODSUCURSAL, rs__1("codmoneda"), codPROVEEDOR, TxtConta2.Tag, TextBox5.Text.Trim, TxtConta1.Tag, TextBox4.Text.Trim, numcuentaiva, rs__1("NUMCOMPROBANTE"), rs__1("FECCOMPROBANTE"), rs__1("TIPOIVA"), rs__1("IMPORTEEXENTA"), 0, rs__1("IMPORTEGRABADA"), rs__1("IMPORTEIVA"), rs__1("COTIZACION1"), rs__1("COTIZACION2"), rs__1("IMPORTEBASEIMPO"), TextBox1.Tag, 0, 0, 1, nogenerar, rs__1("CODTIPOGASTODET"), rs__1("NROTIMBRADO"), rs__1("LOCALES"), rs__1("CANTCUOTAS"), rs__1("NUMCOMPROBANTEASOC"), rs__1("NROTIMBRADOASOC"), rs__1("IMPUTAIVA"), rs__1("IMPUTAIRE"), rs__1("IMPUTAIRP_RSP"), rs__1("NOIMPUTA"), 1)
+                                                            LibroCompras.Insertar(UsuCodigo, EmpCodigo, codCTACONTA, CODSUCURSAL, rs("codmoneda"), codPROVEEDOR, TxtConta2.Tag, TextBox5.Text.Trim, TxtConta1.Tag, TextBox4.Text.Trim, numcuentaiva, rs("NUMCOMPROBANTE"), rs("FECCOMPROBANTE"), rs("TIPOIVA"), rs("IMPORTEEXENTA"), 0, rs("IMPORTEGRABADA"), rs("IMPORTEIVA"), rs("COTIZACION1"), rs("COTIZACION2"), rs("IMPORTEBASEIMPO"), TextBox1.Tag, 0, 0, 1, nogenerar, rs("CODTIPOGASTODET"), rs("NROTIMBRADO"), rs("LOCALES"), rs("CANTCUOTAS"), rs("NUMCOMPROBANTEASOC"), rs("NROTIMBRADOASOC"), rs("IMPUTAIVA"), rs("IMPUTAIRE"), rs("IMPUTAIRP_RSP"), rs("NOIMPUTA"), 1)
 
 
                                                         End If
@@ -1064,7 +1064,7 @@ Partial Public Class ConfirmaNetDevolucion
                                                 ' This runs on normal end, on the Exit Sub above,
                                                 ' and on an exception; the exception still
                                                 ' propagates because there is no Catch.
-                                                rs__1.Close()
+                                                rs.Close()
 
                                                 ''# Cerrar la conexioon con la Base de Datos ###
                                                 conx.Close()
@@ -1108,8 +1108,8 @@ Partial Public Class ConfirmaNetDevolucion
     End Sub
     Private Sub CentroCostoPredeterminado()
         Try
-            Dim ds__1 As New DataSet
-            ds__1 = sentFuncion.Predeterminado("CODCENTRO", "NUMCENTRO", "DESCENTRO", "CENTROCOSTO", Principal.EmpCodigo, "PRIORIDAD")
+            Dim ds As New DataSet
+            ds = sentFuncion.Predeterminado("CODCENTRO", "NUMCENTRO", "DESCENTRO", "CENTROCOSTO", Principal.EmpCodigo, "PRIORIDAD")
         Catch ex As Exception
 
         Finally
@@ -1119,9 +1119,9 @@ Partial Public Class ConfirmaNetDevolucion
 
     Private Sub MonedaCotizacion()
         Try
-            Dim ds__1 As New DataSet
+            Dim ds As New DataSet
 
-            ds__1 = sentFuncion.Moneda_Cotizacion(Principal.EmpCodigo, 2, Me.TextBox1.Text)
+            ds = sentFuncion.Moneda_Cotizacion(Principal.EmpCodigo, 2, Me.TextBox1.Text)
 
         Catch ex As Exception
 
@@ -1334,33 +1334,33 @@ Partial Public Class ConfirmaNetDevolucion
             Dim cadena1 As String
             Dim cadena3 As Boolean
             conx = bd1.Abrir()
-            Dim rs__1 As SqlDataReader
+            Dim rs As SqlDataReader
 
             ''USUARIOS
             cadena1 = sentFuncion.Maximo("CODUSUARIO", "USUARIO")
-            Dim sql__11 As String = ""
-            sql__11 = "SELECT DISTINCT DESUSUARIO,CODEMPRESA, CODUSUARIO, PASSUSUARIO, NIVELCUENTA, USUGRA, FECGRA FROM TELVEZA.dbo.USUARIO U " & vbCrLf & _
+            Dim sqlUsuario As String = ""
+            sqlUsuario = "SELECT DISTINCT DESUSUARIO,CODEMPRESA, CODUSUARIO, PASSUSUARIO, NIVELCUENTA, USUGRA, FECGRA FROM TELVEZA.dbo.USUARIO U " & vbCrLf & _
                       " WHERE LTRIM(RTRIM(U.DESUSUARIO)) NOT IN  " & vbCrLf & _
                       " (SELECT LTRIM(RTRIM(DESUSUARIO)) FROM USUARIO) " & vbCrLf
             Try
-                comando = New SqlCommand(sql__11, conx)
-                rs__1 = comando.ExecuteReader()
+                comando = New SqlCommand(sqlUsuario, conx)
+                rs = comando.ExecuteReader()
                 Dim Usuario As sentUsuario.Usuario
                 Usuario = New sentUsuario.Usuario
-                Do While rs__1.Read
-                    Usuario.Insertar(rs__1("CODUSUARIO"), rs__1("DESUSUARIO"), rs__1("PASSUSUARIO"), rs__1("NIVELCUENTA"), UsuCodigo)
+                Do While rs.Read
+                    Usuario.Insertar(rs("CODUSUARIO"), rs("DESUSUARIO"), rs("PASSUSUARIO"), rs("NIVELCUENTA"), UsuCodigo)
 
 
                 Loop
-                rs__1.Close()
+                rs.Close()
             Finally
 
             End Try
 
 
             cadena1 = sentFuncion.Maximo("codcomprobante", "tipocomprobante")
-            Dim sql__2 As String = ""
-            sql__2 = " /*tipocomprobante*/ " & _
+            Dim sqlTipoComprobante As String = ""
+            sqlTipoComprobante = " /*tipocomprobante*/ " & _
                         " select codcomprobante, isnull(codplancuenta,0) as codplancuenta," & _
                         " codusuario, codempresa, " & _
                         " isnull(numtipocompro, '') as numtipocompro,  " & _
@@ -1379,14 +1379,14 @@ Partial Public Class ConfirmaNetDevolucion
                         " WHERE tipocomprobante.codcomprobante > " & cadena1 & ""
 
             Try
-                comando = New SqlCommand(sql__2, conx)
-                rs__1 = comando.ExecuteReader()
+                comando = New SqlCommand(sqlTipoComprobante, conx)
+                rs = comando.ExecuteReader()
 
                 Dim tipocomprobante As SentComprobante.Comprobante
                 tipocomprobante = New SentComprobante.Comprobante
 
-                Do While rs__1.Read
-                    If (tipocomprobante.Insertar(UsuCodigo, EmpCodigo, rs__1("NUMTIPOCOMPRO"), rs__1("DESCOMPROBANTE"), rs__1("COMPRAS"), rs__1("VENTAS"), rs__1("COBROS"), rs__1("PAGOS"), rs__1("INVENTARIO"), rs__1("CONVENTAS"), rs__1("CONCOMPRAS"), rs__1("ncredito"), rs__1("ndebito"), rs__1("otros"), rs__1("CODPLANCUENTA"))) > 0 Then
+                Do While rs.Read
+                    If (tipocomprobante.Insertar(UsuCodigo, EmpCodigo, rs("NUMTIPOCOMPRO"), rs("DESCOMPROBANTE"), rs("COMPRAS"), rs("VENTAS"), rs("COBROS"), rs("PAGOS"), rs("INVENTARIO"), rs("CONVENTAS"), rs("CONCOMPRAS"), rs("ncredito"), rs("ndebito"), rs("otros"), rs("CODPLANCUENTA"))) > 0 Then
 
                     Else
                         Mensaje("No se completo la actualización de tipo de comprobante, reintente")
@@ -1394,7 +1394,7 @@ Partial Public Class ConfirmaNetDevolucion
                     End If
 
                 Loop
-                rs__1.Close()
+                rs.Close()
 
             Finally
 
@@ -1403,21 +1403,21 @@ Partial Public Class ConfirmaNetDevolucion
             cadena1 = sentFuncion.Maximo("CODCOBRADOR", "COBRADOR")
 
 
-            Dim sql__4 As String = ""
-            sql__4 = " /*Cobrador*/ " & _
+            Dim sqlCobrador As String = ""
+            sqlCobrador = " /*Cobrador*/ " & _
                     " select CODCOBRADOR, CODUSUARIO, CODEMPRESA, NUMCOBRADOR, USUARIO, DESCOBRADOR, FECGRA  " & _
                     " from COBRADOR  " & _
                     " WHERE COBRADOR.CODCOBRADOR > " & cadena1 & ""
 
 
             Try
-                comando = New SqlCommand(sql__4, conx)
-                rs__1 = comando.ExecuteReader()
+                comando = New SqlCommand(sqlCobrador, conx)
+                rs = comando.ExecuteReader()
 
                 Dim COBRADOR As SentCobrador.Cobrador
                 COBRADOR = New SentCobrador.Cobrador
-                Do While rs__1.Read
-                    If (COBRADOR.Insertar(rs__1("CODCOBRADOR"), UsuCodigo, EmpCodigo, rs__1("NUMCOBRADOR"), rs__1("DESCOBRADOR"), Principal.UsuCodigo)) > 0 Then
+                Do While rs.Read
+                    If (COBRADOR.Insertar(rs("CODCOBRADOR"), UsuCodigo, EmpCodigo, rs("NUMCOBRADOR"), rs("DESCOBRADOR"), Principal.UsuCodigo)) > 0 Then
 
                     Else
                         Mensaje("No se completo la actualización de cobrador, reintente")
@@ -1425,7 +1425,7 @@ Partial Public Class ConfirmaNetDevolucion
                     End If
 
                 Loop
-                rs__1.Close()
+                rs.Close()
             Finally
 
             End Try
@@ -1435,21 +1435,21 @@ Partial Public Class ConfirmaNetDevolucion
             cadena1 = sentFuncion.Maximo("CODVENDEDOR", "VENDEDOR")
 
 
-            Dim sql__7 As String = ""
+            Dim sqlVendedor As String = ""
 
-            sql__7 = " /*Vendedor*/ " & _
+            sqlVendedor = " /*Vendedor*/ " & _
                     " select CODVENDEDOR, CODUSUARIO, CODEMPRESA, NUMVENDEDOR, USUARIO, DESVENDEDOR, FECGRA " & _
                     " from VENDEDOR " & _
                     " WHERE VENDEDOR.CODVENDEDOR  > " & cadena1 & ""
 
             Try
-                comando = New SqlCommand(sql__7, conx)
-                rs__1 = comando.ExecuteReader()
+                comando = New SqlCommand(sqlVendedor, conx)
+                rs = comando.ExecuteReader()
 
                 Dim VENDEDOR As SentVendedor.Vendedor
                 VENDEDOR = New SentVendedor.Vendedor
-                Do While rs__1.Read
-                    If (VENDEDOR.Insertar(rs__1("CODVENDEDOR"), UsuCodigo, EmpCodigo, rs__1("NUMVENDEDOR"), rs__1("DESVENDEDOR"), Principal.UsuCodigo)) > 0 Then
+                Do While rs.Read
+                    If (VENDEDOR.Insertar(rs("CODVENDEDOR"), UsuCodigo, EmpCodigo, rs("NUMVENDEDOR"), rs("DESVENDEDOR"), Principal.UsuCodigo)) > 0 Then
 
                     Else
                         Mensaje("No se completo la actualización de vendedor, reintente")
@@ -1457,26 +1457,26 @@ Partial Public Class ConfirmaNetDevolucion
                     End If
 
                 Loop
-                rs__1.Close()
+                rs.Close()
             Finally
 
             End Try
 
             cadena1 = sentFuncion.Maximo("CODPAIS", "PAIS")
 
-            Dim sql__9 As String = ""
-            sql__9 = " /*PAIS*/ " & _
+            Dim sqlPais As String = ""
+            sqlPais = " /*PAIS*/ " & _
                      " select CODpais, CODUSUARIO, CODEMPRESA, NUMpais, DESpais, PRIORIDAD, FECGRA " & _
                      " from PAIS " & _
                      " WHERE CODPAIS > " & cadena1 & ""
             Try
-                comando = New SqlCommand(sql__9, conx)
-                rs__1 = comando.ExecuteReader()
+                comando = New SqlCommand(sqlPais, conx)
+                rs = comando.ExecuteReader()
 
                 Dim PAIS As SentPais.Pais
                 PAIS = New SentPais.Pais
-                Do While rs__1.Read
-                    If (PAIS.Insertar(rs__1("CODPAIS"), UsuCodigo, EmpCodigo, rs__1("NUMPAIS"), rs__1("DESPAIS"), rs__1("PRIORIDAD"))) > 0 Then
+                Do While rs.Read
+                    If (PAIS.Insertar(rs("CODPAIS"), UsuCodigo, EmpCodigo, rs("NUMPAIS"), rs("DESPAIS"), rs("PRIORIDAD"))) > 0 Then
 
                     Else
                         Mensaje("No se completo la actualización de país, reintente")
@@ -1484,26 +1484,26 @@ Partial Public Class ConfirmaNetDevolucion
                     End If
 
                 Loop
-                rs__1.Close()
+                rs.Close()
             Finally
 
             End Try
 
 
             cadena1 = sentFuncion.Maximo("CODPAIS", "PAIS")
-            Dim sql__10 As String = ""
-            sql__10 = " /*DEPARTAMENTO*/ " & _
+            Dim sqlDepartamento As String = ""
+            sqlDepartamento = " /*DEPARTAMENTO*/ " & _
                   " select CODDEPARTAMENTO, CODUSUARIO, CODEMPRESA, CODPAIS, NUMDEPARTAMENTO, DESDEPARTAMENTO, FECGRA " & _
                   " from DEPARTAMENTO " & _
                   " WHERE DEPARTAMENTO.CODDEPARTAMENTO > " & cadena1 & ""
             Try
-                comando = New SqlCommand(sql__10, conx)
-                rs__1 = comando.ExecuteReader()
+                comando = New SqlCommand(sqlDepartamento, conx)
+                rs = comando.ExecuteReader()
 
                 Dim DEPARTAMENTO As SentDepartamento.Departamento
                 DEPARTAMENTO = New SentDepartamento.Departamento
-                Do While rs__1.Read
-                    If (DEPARTAMENTO.Insertar(rs__1("CODDEPARTAMENTO"), UsuCodigo, EmpCodigo, rs__1("NUMDEPARTAMENTO"), rs__1("DESDEPARTAMENTO"), rs__1("CODPAIS"))) > 0 Then
+                Do While rs.Read
+                    If (DEPARTAMENTO.Insertar(rs("CODDEPARTAMENTO"), UsuCodigo, EmpCodigo, rs("NUMDEPARTAMENTO"), rs("DESDEPARTAMENTO"), rs("CODPAIS"))) > 0 Then
 
                     Else
                         Mensaje("No se completo la actualización de departamento, reintente")
@@ -1511,7 +1511,7 @@ Partial Public Class ConfirmaNetDevolucion
                     End If
 
                 Loop
-                rs__1.Close()
+                rs.Close()
             Finally
 
             End Try
@@ -1523,19 +1523,19 @@ Partial Public Class ConfirmaNetDevolucion
             cadena1 = sentFuncion.Maximo("CODCIUDAD", "CIUDAD")
 
 
-            Dim sql__12 As String = ""
-            sql__12 = " /*CIUDAD*/ " & _
+            Dim sqlCiudad As String = ""
+            sqlCiudad = " /*CIUDAD*/ " & _
                   " select CODCIUDAD, CODUSUARIO, CODEMPRESA, CODDEPARTAMENTO, NUMCIUDAD, DESCIUDAD, FECGRA " & _
                   " from CIUDAD " & _
                   " WHERE CIUDAD.CODCIUDAD  > " & cadena1 & ""
             Try
-                comando = New SqlCommand(sql__12, conx)
-                rs__1 = comando.ExecuteReader()
+                comando = New SqlCommand(sqlCiudad, conx)
+                rs = comando.ExecuteReader()
 
                 Dim CIUDAD As SentCiudad.Ciudad
                 CIUDAD = New SentCiudad.Ciudad
-                Do While rs__1.Read
-                    If (CIUDAD.Insertar(rs__1("CODCIUDAD"), UsuCodigo, EmpCodigo, rs__1("NUMCIUDAD"), rs__1("DESCIUDAD"), rs__1("CODDEPARTAMENTO"))) > 0 Then
+                Do While rs.Read
+                    If (CIUDAD.Insertar(rs("CODCIUDAD"), UsuCodigo, EmpCodigo, rs("NUMCIUDAD"), rs("DESCIUDAD"), rs("CODDEPARTAMENTO"))) > 0 Then
 
                     Else
                         Mensaje("No se completo la actualización de ciudad, reintente")
@@ -1543,7 +1543,7 @@ Partial Public Class ConfirmaNetDevolucion
                     End If
 
                 Loop
-                rs__1.Close()
+                rs.Close()
             Finally
 
             End Try
@@ -1553,21 +1553,21 @@ Partial Public Class ConfirmaNetDevolucion
             cadena1 = sentFuncion.Maximo("CODZONA", "ZONA")
 
 
-            Dim sql__14 As String = ""
-            sql__14 = " /*ZONA*/ " & _
+            Dim sqlZona As String = ""
+            sqlZona = " /*ZONA*/ " & _
                 " select CODZONA, CODSUCURSAL, CODUSUARIO, CODEMPRESA, CODCIUDAD, NUMZONA, DESZONA, FECGRA " & _
                 " from ZONA " & _
                 " WHERE ZONA.CODZONA > " & cadena1 & ""
 
 
             Try
-                comando = New SqlCommand(sql__14, conx)
-                rs__1 = comando.ExecuteReader()
+                comando = New SqlCommand(sqlZona, conx)
+                rs = comando.ExecuteReader()
 
                 Dim ZONA As SentZona.Zona
                 ZONA = New SentZona.Zona
-                Do While rs__1.Read
-                    If (ZONA.Insertar(rs__1("CODZONA"), UsuCodigo, EmpCodigo, rs__1("NUMZONA"), rs__1("DESZONA"), rs__1("CODCIUDAD"))) > 0 Then
+                Do While rs.Read
+                    If (ZONA.Insertar(rs("CODZONA"), UsuCodigo, EmpCodigo, rs("NUMZONA"), rs("DESZONA"), rs("CODCIUDAD"))) > 0 Then
 
                     Else
                         Mensaje("No se completo la actualización de zona, reintente")
@@ -1575,7 +1575,7 @@ Partial Public Class ConfirmaNetDevolucion
                     End If
 
                 Loop
-                rs__1.Close()
+                rs.Close()
             Finally
 
             End Try
@@ -1585,9 +1585,9 @@ Partial Public Class ConfirmaNetDevolucion
             cadena1 = sentFuncion.Maximo("CODCLIENTE", "CLIENTES")
 
 
-            Dim sql__6 As String = ""
+            Dim sqlClientes As String = ""
 
-            sql__6 = sql__6 & " select MAX(LTRIM(RTRIM(C.CODCLIENTE))) AS CODCLIENTE,  " & vbCrLf & _
+            sqlClientes = sqlClientes & " select MAX(LTRIM(RTRIM(C.CODCLIENTE))) AS CODCLIENTE,  " & vbCrLf & _
                      "  MAX(LTRIM(RTRIM(NUMCLIENTE))) AS NUMCLIENTE,  " & vbCrLf & _
                      " MAX(LTRIM(RTRIM(NOMBRE))) AS NOMBRE, " & vbCrLf & _
                      " MAX(RTRIM(LTRIM(APELLIDO))) AS APELLIDO, " & vbCrLf & _
@@ -1624,10 +1624,10 @@ Partial Public Class ConfirmaNetDevolucion
 
             cadena3 = False
             Try
-                comando = New SqlCommand(sql__6, conx)
+                comando = New SqlCommand(sqlClientes, conx)
                 comando.Parameters.AddWithValue("@FECHADESDE", TextBox7.Text.Trim())
                 comando.Parameters.AddWithValue("@FECHAHASTA", TextBox8.Text.Trim())
-                rs__1 = comando.ExecuteReader()
+                rs = comando.ExecuteReader()
 
                 Dim CLIENTES As SentClientes.Clientes
                 Dim LimCredito As String
@@ -1635,12 +1635,12 @@ Partial Public Class ConfirmaNetDevolucion
 
                 CLIENTES = New SentClientes.Clientes
 
-                Do While rs__1.Read
-                    LimCredito = rs__1("LIMCREDITO")
-                    PorcentajeS = rs__1("PORCENTAJE")
+                Do While rs.Read
+                    LimCredito = rs("LIMCREDITO")
+                    PorcentajeS = rs("PORCENTAJE")
 
 
-                    If CLIENTES.Insertar(rs__1("NUMCLIENTE"), rs__1("NOMBRE"), rs__1("APELLIDO"), UsuCodigo, EmpCodigo, rs__1("CODPLANCUENTA"), rs__1("CODZONA"), rs__1("CODCOBRADOR"), rs__1("CODVENDEDOR"), rs__1("CODTIPOCLIENTE"), rs__1("NUMCEDULA"), rs__1("RUC"), rs__1("DIRECCION"), rs__1("TELEFONO"), rs__1("CELULAR"), rs__1("FAX"), rs__1("EMAIL"), rs__1("WEB"), LimCredito.Replace(",", "."), rs__1("FECHAINGRESO"), PorcentajeS.Replace(",", "."), rs__1("OBSERVACION"), 0, "") > 0 Then
+                    If CLIENTES.Insertar(rs("NUMCLIENTE"), rs("NOMBRE"), rs("APELLIDO"), UsuCodigo, EmpCodigo, rs("CODPLANCUENTA"), rs("CODZONA"), rs("CODCOBRADOR"), rs("CODVENDEDOR"), rs("CODTIPOCLIENTE"), rs("NUMCEDULA"), rs("RUC"), rs("DIRECCION"), rs("TELEFONO"), rs("CELULAR"), rs("FAX"), rs("EMAIL"), rs("WEB"), LimCredito.Replace(",", "."), rs("FECHAINGRESO"), PorcentajeS.Replace(",", "."), rs("OBSERVACION"), 0, "") > 0 Then
                         cadena3 = True
                     Else
                         Mensaje("No se completo la actualización de clientes, reintente")
@@ -1648,7 +1648,7 @@ Partial Public Class ConfirmaNetDevolucion
                     End If
 
                 Loop
-                rs__1.Close()
+                rs.Close()
 
                 If cadena3 = False Then
                     Mensaje("No existen registros para actualizar")
@@ -1711,7 +1711,7 @@ Partial Public Class ConfirmaNetDevolucion
                 Exit Sub
             End If
 
-            Dim sql__1 As String = ""
+            Dim sql As String = ""
 
             ' NUMPROVEEDOR is the customer number plus " NC", so "120" becomes "120 NC". NUMCEDULA
             ' is the cedula when it is not blank; otherwise it is the part of the RUC before '-'.
@@ -1720,7 +1720,7 @@ Partial Public Class ConfirmaNetDevolucion
             ' the cedula and that part of the RUC, so each ID gives one supplier, customers with
             ' only a RUC included, and the other columns take their MAX. GUION
             ' is the second-to-last character of the RUC, for example "-" in "80012345-6".
-            sql__1 = "select MAX(d.CODUSUARIO) as CODUSUARIO , " & vbCrLf & _
+            sql = "select MAX(d.CODUSUARIO) as CODUSUARIO , " & vbCrLf & _
                      "  MAx(D.CODEMPRESA) AS CODEMPRESA,  " & vbCrLf & _
                      "  max(C.CODZONA) AS CODZONA, " & vbCrLf & _
                      "  max(4) AS CODPLANCUENTA,  " & vbCrLf & _
@@ -1765,7 +1765,7 @@ Partial Public Class ConfirmaNetDevolucion
             conx = bd1.Abrir()
             Try
                 comando.Connection = conx
-                comando.CommandText = sql__1
+                comando.CommandText = sql
                 ' CommandTimeout is in seconds, so 300000 allows about 83 hours.
                 comando.CommandTimeout = 300000
                 comando.Parameters.AddWithValue("@FECHADESDE", Me.TextBox7.Text)
@@ -1981,7 +1981,7 @@ Partial Public Class ConfirmaNetDevolucion
         Dim filtro, SUBQUERY As String
         Dim PRUEBA As SentLibroCompra.LibroCompra
         PRUEBA = New SentLibroCompra.LibroCompra
-        Dim rs__ As SqlDataReader
+        Dim rs As SqlDataReader
         filtro = ""
         Dim Dialogo As New frmMensaje
         Dialogo.lblMensaje.Text = "Desea revertir las devoluciones de las tiendas?"
@@ -2005,7 +2005,7 @@ Partial Public Class ConfirmaNetDevolucion
 
                 ' The condition is passed in the company argument so that only the row for
                 ' SucCodigo is returned.
-                rs__ = sentFuncion.Buscar("CODSUCURSAL", "NUMSUCURSAL", "DESSUCURSAL", "SUCURSAL", "1 AND CODSUCURSAL = " & SucCodigo, 0, "")
+                rs = sentFuncion.Buscar("CODSUCURSAL", "NUMSUCURSAL", "DESSUCURSAL", "SUCURSAL", "1 AND CODSUCURSAL = " & SucCodigo, 0, "")
 
                 ' Both dates give a range. Only one date gives that single day (BETWEEN the same
                 ' value twice). No dates gives no date filter at all, so every import of the
@@ -2023,10 +2023,10 @@ Partial Public Class ConfirmaNetDevolucion
                 End If
                 ' Only the last row read is kept. With no row, SUBQUERY stays Nothing and the
                 ' filter compares NUMSUCURSAL with ''.
-                Do While rs__.Read
-                    SUBQUERY = rs__("Numcodigo")
+                Do While rs.Read
+                    SUBQUERY = rs("Numcodigo")
                 Loop
-                rs__.Close()
+                rs.Close()
 
                 filtro = filtro + "AND S.NUMSUCURSAL = '" & SUBQUERY & "'"
 
