@@ -62,14 +62,14 @@ Partial Public Class ConfirmaNetDevolucion
 
     Dim fecmov As String
 
-    Dim holi As Long
+    Dim hayVentasNuevas As Long
 
     Dim condicion As String
     Dim nogenerar As Integer
     Dim codPROVEEDOR As String
     Dim CODSUCURSAL As String
     Dim NUMCOMPROBANTE As String
-    Dim PRUEBA As SentLibroCompra.LibroCompra
+    Dim LibroCompras As SentLibroCompra.LibroCompra
     Private campo_descripcion_tabla As String
     Private CODCOMPROBANTE As Long
 
@@ -1979,8 +1979,8 @@ Partial Public Class ConfirmaNetDevolucion
     ''' </summary>
     Private Sub Button1_Click_2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click, cmdRevertir.Click
         Dim filtro, SUBQUERY As String
-        Dim PRUEBA As SentLibroCompra.LibroCompra
-        PRUEBA = New SentLibroCompra.LibroCompra
+        Dim LibroCompras As SentLibroCompra.LibroCompra
+        LibroCompras = New SentLibroCompra.LibroCompra
         Dim rs As SqlDataReader
         filtro = ""
         Dim Dialogo As New frmMensaje
@@ -2030,7 +2030,7 @@ Partial Public Class ConfirmaNetDevolucion
 
                 filtro = filtro + "AND S.NUMSUCURSAL = '" & SUBQUERY & "'"
 
-                PRUEBA.REVERTIRIMPORT(filtro)
+                LibroCompras.REVERTIRIMPORT(filtro)
                 Me.Cursor = Cursors.Default
                 MsgBox("Registros eliminados correctamente", MsgBoxStyle.Exclamation)
 

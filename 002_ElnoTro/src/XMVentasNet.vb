@@ -36,7 +36,7 @@ Public Class XMVentasNet
     ''' sets 1 and a duplicate sets 0, so a trailing duplicate leaves 0 and no inserts run even if
     ''' earlier rows were queued in Detalle.
     ''' </summary>
-    Private holi As Long
+    Private hayVentasNuevas As Long
     ''' <summary>
     ''' Folder containing the STA0050 sales file read by the export.
     ''' </summary>
@@ -702,7 +702,7 @@ Public Class XMVentasNet
         Dim Factor As Decimal
 
         sentLibroVenta = New SentLibroVentas.LibroVenta
-        holi = 0
+        hayVentasNuevas = 0
 
         strSQL = "INSERT INTO CONVENTAS(CODCONVENTAS, NUMVENTA, CODUSUARIO, CODEMPRESA, CODCOMPROBANTE, CODASIENTO, CODSUCURSAL, CODMONEDA, CODCLIENTE, CUENTAH, CUENTAD, CUENTAI, NUMCOMPROBANTE, FECCOMPROBANTE, TIPOIVA, IMPORTEEXENTA, IMPORTERETENCION, IMPORTEGRABADA, IMPORTEIVA, COTIZACION1, COTIZACION2, FECGRA, IMPORTEBASEIMPO, CODCENTRO, DESDETICKET, HASTATICKET, CODIVA, PORCENTAJEIVA, COHEFICIENTE, ANULADO, COMENTARIOD, COMENTARIOH, ACCION) VALUES("
 
@@ -768,7 +768,7 @@ Public Class XMVentasNet
                         'controla q no se repitan los numeros de comprobantes en las tablas q correspondan
                         If Not sentFuncion.Validar_Tabla_cod_string("NUMCOMPROBANTE", "CONVENTAS", "NUMCOMPROBANTE", numcom, Principal.EmpCodigo) Then
 
-                            holi = 1
+                            hayVentasNuevas = 1
 
                             Dim varFilaNueva As DataRow
 
@@ -856,7 +856,7 @@ Public Class XMVentasNet
         ' Keys are numbered consecutively from these two starting values, one per Detalle row.
         ' Nothing here reserves them, so another insert into CONVENTAS between Maximo and the
         ' inserts below would take the same key.
-        If holi = 1 Then
+        If hayVentasNuevas = 1 Then
             IdConVentas = sentFuncion.Maximo("CODCONVENTAS", "CONVENTAS") + 1
             IdVenta = sentLibroVenta.NuevaVenta(Principal.EmpCodigo)
 
