@@ -382,8 +382,7 @@ Partial Public Class ConfirmaNetDevolucion
         For Each xmlNode In xmlDoc("configuration")("Usuario")
             If xmlNode.Name = "add" Then
                 If xmlNode.Attributes.GetNamedItem("key").Value = "Confirma" Then
-                    ' 2 is FormWindowState.Maximized.
-                    If Me.WindowState = 2 Then
+                    If Me.WindowState = FormWindowState.Maximized Then
                         xmlNode.Attributes.GetNamedItem("value").Value = "1"
                     Else
                         xmlNode.Attributes.GetNamedItem("value").Value = "0"
@@ -417,30 +416,29 @@ Partial Public Class ConfirmaNetDevolucion
     End Sub
 
     ''' <summary>
-    ''' KeyCode 40 is the Down arrow and 38 is the Up arrow; these handlers move focus between
-    ''' fields.
+    ''' The Down and Up arrows move the focus between fields.
     ''' </summary>
     Private Sub TextBox1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TxtConta1.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TextBox8.Focus()
         End If
     End Sub
     Private Sub TextBox7_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox7.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TextBox8.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TextBox5.Focus()
         End If
     End Sub
     Private Sub TextBox8_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox8.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TextBox2.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TextBox7.Focus()
         End If
     End Sub
@@ -784,10 +782,10 @@ Partial Public Class ConfirmaNetDevolucion
         End If
     End Sub
     Private Sub TextBox4_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox4.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TxtConta2.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TxtConta1.Focus()
         End If
     End Sub
@@ -799,10 +797,10 @@ Partial Public Class ConfirmaNetDevolucion
     End Sub
 
     Private Sub TextBox5_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox5.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TextBox7.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TxtConta2.Focus()
         End If
     End Sub
@@ -813,10 +811,10 @@ Partial Public Class ConfirmaNetDevolucion
         End If
     End Sub
     Private Sub RadioButton1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RadioButton1.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TxtConta1.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TextBox1.Focus()
         End If
     End Sub
@@ -827,10 +825,10 @@ Partial Public Class ConfirmaNetDevolucion
         TipoIva = 1
     End Sub
     Private Sub RadioButton2_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RadioButton2.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TxtConta1.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TxtConta1.Focus()
         End If
     End Sub
@@ -1303,19 +1301,19 @@ Partial Public Class ConfirmaNetDevolucion
         funFecha = funFecha & "/" & Format(Now, "yyyy")
     End Function
     Private Sub TxtConta2_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TxtConta2.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TextBox5.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TextBox4.Focus()
         End If
     End Sub
 
     Private Sub TxtConta1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TxtConta1.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TextBox4.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TextBox1.Focus()
         End If
     End Sub
@@ -1854,10 +1852,10 @@ Partial Public Class ConfirmaNetDevolucion
     End Sub
 
     Private Sub TextBox11_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TextBox7.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TextBox5.Focus()
         End If
     End Sub
@@ -1867,10 +1865,10 @@ Partial Public Class ConfirmaNetDevolucion
     End Sub
 
     Private Sub TextBox2_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox2.KeyDown
-        If (e.KeyCode = 40) Then
+        If (e.KeyCode = Keys.Down) Then
             TextBox3.Focus()
         End If
-        If (e.KeyCode = 38) Then
+        If (e.KeyCode = Keys.Up) Then
             TextBox8.Focus()
         End If
     End Sub
