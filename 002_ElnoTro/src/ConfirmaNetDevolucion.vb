@@ -2096,14 +2096,14 @@ Partial Public Class ConfirmaNetDevolucion
                 cmd = New SqlCommand(SQU, conn)
                 dr = cmd.ExecuteReader
 
-                Dim o1 As sentUsuario.Usuario = New sentUsuario.Usuario
+                Dim oUsuario As sentUsuario.Usuario = New sentUsuario.Usuario
                 Dim FECGRA As String
 
                 While dr.Read
 
                     ' The insert result is not checked here, so a user row that fails to insert
                     ' does not stop the later steps.
-                    o1.Insertar( _
+                    oUsuario.Insertar( _
                                     dr.Item("CODUSUARIO"), _
                                     dr.Item("DESUSUARIO"), _
                                     dr.Item("PASSUSUARIO"), _
@@ -2220,14 +2220,14 @@ Partial Public Class ConfirmaNetDevolucion
                 cmd = New SqlCommand(SQU, conn)
                 dr = cmd.ExecuteReader
 
-                Dim o3 As SentCobrador.Cobrador = New SentCobrador.Cobrador
+                Dim oCobrador As SentCobrador.Cobrador = New SentCobrador.Cobrador
                 Dim FECGRA As String
 
                 While dr.Read
 
                     ' The central CODCOBRADOR is passed on to the insert, unlike the voucher
                     ' types, where no code is passed.
-                    If (o3.Insertar( _
+                    If (oCobrador.Insertar( _
                                     dr.Item("CODCOBRADOR"), _
                                            Principal.UsuCodigo, _
                                            Principal.EmpCodigo, _
@@ -2275,12 +2275,12 @@ Partial Public Class ConfirmaNetDevolucion
                 dr = cmd.ExecuteReader
 
 
-                Dim o4 As SentVendedor.Vendedor = New SentVendedor.Vendedor
+                Dim oVendedor As SentVendedor.Vendedor = New SentVendedor.Vendedor
                 Dim FECGRA As String
 
                 While dr.Read
 
-                    If (o4.Insertar( _
+                    If (oVendedor.Insertar( _
                                     dr.Item("CODVENDEDOR"), _
                                            Principal.UsuCodigo, _
                                            Principal.EmpCodigo, _
