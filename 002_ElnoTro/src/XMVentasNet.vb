@@ -288,12 +288,12 @@ Public Class XMVentasNet
 
     ' Lee las confguraciones hechas en el xml 
     Public Sub Configuraciones()
-        Dim laver As Assembly
-        laver = Assembly.GetExecutingAssembly()
+        Dim asm As Assembly
+        asm = Assembly.GetExecutingAssembly()
 
         'levanta las configuraciones
         Dim Config As System.IO.FileInfo
-        Dim Arch As String = laver.Location
+        Dim Arch As String = asm.Location
         Arch = System.IO.Path.GetDirectoryName(Arch)
         Config = New System.IO.FileInfo(Arch & "\OndaNet.xml")
         Dim Xdoc As New XmlDocument()
@@ -344,9 +344,9 @@ Public Class XMVentasNet
     ''' </summary>
     Private Sub XMVentas_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
-        Dim laver As Assembly = Assembly.GetExecutingAssembly
+        Dim asm As Assembly = Assembly.GetExecutingAssembly
         Dim Config As FileInfo
-        Dim Arch As String = laver.Location
+        Dim Arch As String = asm.Location
         Arch = System.IO.Path.GetDirectoryName(Arch)
         Config = New FileInfo(Arch & "\OndaNet.xml")
         Dim Xdoc As New XmlDocument()
@@ -581,10 +581,10 @@ Public Class XMVentasNet
         pldirmovim = dirmovim
         Dim strCnx As String = "Driver={Microsoft dBase Driver (*.dbf)};DBQ=" + pldirmovim
         Dim aConnection As OdbcConnection = New OdbcConnection(strCnx)
-        Dim srtSQL As String = "SELECT codsuc, fecmov, tipcom, tipven, numcom, totexe, totgra, gravdes, exendes, tiva, tipven, factor FROM STA0050 where codsuc = '" + Replace(sucdes, "'", "''") + "' "
+        Dim strSQL As String = "SELECT codsuc, fecmov, tipcom, tipven, numcom, totexe, totgra, gravdes, exendes, tiva, tipven, factor FROM STA0050 where codsuc = '" + Replace(sucdes, "'", "''") + "' "
         aConnection.Open()
         Try
-            Dim aCommand As OdbcCommand = New OdbcCommand(srtSQL, aConnection)
+            Dim aCommand As OdbcCommand = New OdbcCommand(strSQL, aConnection)
             Dim aReader As OdbcDataReader = aCommand.ExecuteReader()
             Try
                 'esta parte verifica si ya existe el arcchivo
@@ -634,16 +634,15 @@ Public Class XMVentasNet
     End Sub
 
     ''' <summary>
-    ''' Parameters follow the INSERT column order: numcom, totexe, totgra, exendes, gravdes, tiva,
-    ''' codsuc, fecmov, tipven, tipcom, factor. Numbers are joined into the SQL text through
+    ''' Parameters follow the INSERT column order. Numbers are joined into the SQL text through
     ''' ToString, so they only parse when the current culture's decimal separator is a period.
     ''' </summary>
-    Public Sub grabar(ByVal param1 As Integer, ByVal param2 As Decimal, ByVal param3 As Decimal, ByVal param4 As Decimal, ByVal param5 As Decimal, ByVal param6 As Decimal, ByVal param7 As String, ByVal param8 As String, ByVal param9 As String, ByVal param10 As String, ByVal param11 As Decimal)
+    Public Sub grabar(ByVal numcom As Integer, ByVal totexe As Decimal, ByVal totgra As Decimal, ByVal exendes As Decimal, ByVal gravdes As Decimal, ByVal tiva As Decimal, ByVal codsuc As String, ByVal fecmov As String, ByVal tipven As String, ByVal tipcom As String, ByVal factor As Decimal)
         Dim pldirmovim As String
         pldirmovim = Dirtemporal
         Dim strCnx As String = "Driver={Microsoft dBase Driver (*.dbf)};DBQ=" + (pldirmovim)
         Dim aConnection As OdbcConnection = New OdbcConnection(strCnx)
-        Dim aStrSQL As String = "INSERT INTO EXP (numcom, totexe, totgra, exendes, gravdes, tiva, codsuc, fecmov, tipven, tipcom, factor) values (" & param1 & " , " & param2 & " , " & param3 & " , " & param4 & " , " & param5 & " , " & param6 & " , '" & Replace(param7, "'", "''") & "' , '" & Replace(param8, "'", "''") & "', '" & Replace(param9, "'", "''") & "', '" & Replace(param10, "'", "''") & "', " & param11 & ")"
+        Dim aStrSQL As String = "INSERT INTO EXP (numcom, totexe, totgra, exendes, gravdes, tiva, codsuc, fecmov, tipven, tipcom, factor) values (" & numcom & " , " & totexe & " , " & totgra & " , " & exendes & " , " & gravdes & " , " & tiva & " , '" & Replace(codsuc, "'", "''") & "' , '" & Replace(fecmov, "'", "''") & "', '" & Replace(tipven, "'", "''") & "', '" & Replace(tipcom, "'", "''") & "', " & factor & ")"
 
         Dim aCommand As OdbcCommand = New OdbcCommand(aStrSQL, aConnection)
         aConnection.Open()
