@@ -479,8 +479,7 @@ Friend Class Buscar
         'Cargando configuracion general
         Dim assem As Assembly = Assembly.GetExecutingAssembly()
         Dim exeLoc As String = assem.Location
-        Dim sPath As String = exeLoc
-        sPath = System.IO.Path.GetDirectoryName(exeLoc)
+        Dim sPath As String = System.IO.Path.GetDirectoryName(exeLoc)
         Dim f As New FileInfo(sPath & "\ElriVo.xml")
         Dim doc As New XmlDocument()
         ' With no resolver, the document loads without fetching any external DTD or entity.
@@ -513,8 +512,7 @@ Friend Class Buscar
 
         Dim assem As Assembly = Assembly.GetExecutingAssembly()
         Dim exeLoc As String = assem.Location
-        Dim sPath As String = exeLoc
-        sPath = System.IO.Path.GetDirectoryName(exeLoc)
+        Dim sPath As String = System.IO.Path.GetDirectoryName(exeLoc)
         Dim f As New FileInfo(sPath & "\ElriVo.xml")
         Dim doc As New XmlDocument()
         doc.XmlResolver = Nothing

@@ -322,8 +322,7 @@ Partial Public Class ConfirmaNetDevolucion
         Dim xmlNode As XmlNode
 
         Dim ruta As String = asm.Location
-        Dim ruta_config As String = ruta
-        ruta_config = Path.GetDirectoryName(ruta)
+        Dim ruta_config As String = Path.GetDirectoryName(ruta)
         fic = New FileInfo(ruta_config & "\OndaNet.xml")
         Dim xmlDoc As New XmlDocument
         ' With no resolver, Load does not fetch external DTDs or entities.
@@ -368,8 +367,7 @@ Partial Public Class ConfirmaNetDevolucion
         Dim xmlNode As XmlNode
 
         Dim ruta As String = asm.Location
-        Dim ruta_config As String = ruta
-        ruta_config = Path.GetDirectoryName(ruta)
+        Dim ruta_config As String = Path.GetDirectoryName(ruta)
         fic = New FileInfo(ruta_config & "\OndaNet.xml")
         Dim xmlDoc As New XmlDocument
         xmlDoc.XmlResolver = Nothing
