@@ -21,7 +21,7 @@ test)
         tests/bin/Debug/net48/Tests.dll --noresult
     ;;
 start)
-    # The SQL Server stand-in on the port that 002_ElnoTro/src/Total.xml names; its catalogs live
+    # The SQL Server stand-in on the port that ElnoTro/Total.xml names; its catalogs live
     # in datos/ and are made from BaseDatos/ on the first run. "start ejemplo" keeps them in
     # datos-ejemplo/ instead, made with the sample rows of BaseDatos/ejemplo/ as well.
     datos=datos esquema=BaseDatos
@@ -37,7 +37,7 @@ start)
     servidor=$!
     trap 'kill $servidor 2>/dev/null' EXIT
     until (exec 3<>/dev/tcp/127.0.0.1/14330) 2>/dev/null; do kill -0 $servidor; sleep 0.2; done
-    programa=002_ElnoTro/src/bin/Debug/net48/ElnoTro.exe
+    programa=ElnoTro/bin/Debug/net48/ElnoTro.exe
     if [ -n "${DISPLAY:-}" ]; then mono "$programa"; else xvfb-run -a mono "$programa"; fi
     ;;
 *)
