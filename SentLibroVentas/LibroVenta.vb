@@ -20,7 +20,7 @@ Public Class LibroVenta
     Dim fecha, b As DateTime
     Public Function Ajuste(ByVal importe As Decimal, ByVal candecimales As Integer)
 
-        If CDbl(CDec(importe * CDec(10 ^ candecimales) - Int(importe * CDec(10 ^ candecimales)))) = 0.5 Then importe = CDec(CDbl(importe) + 0.01 / 10 ^ candecimales)
+        If importe * CDec(10 ^ candecimales) - Int(importe * CDec(10 ^ candecimales)) = 0.5 Then importe = importe + 0.01 / 10 ^ candecimales
         importe = Math.Round(importe, candecimales)
         Return importe
     End Function
@@ -57,7 +57,7 @@ Public Class LibroVenta
                              ByVal cantCuotas As String, _
                              ByVal nroTimbrado As String) As String()
 
-        Dim pp(1) As String
+        Dim vResultadoActual(1) As String
         '--
         cnn = New SqlConnection
         cnn = ser.Abrir
@@ -302,18 +302,18 @@ Public Class LibroVenta
             cmd.ExecuteNonQuery()
 
         Catch ex As Exception
-            pp(0) = -1
-            pp(1) = -1
-            Return pp
+            vResultadoActual(0) = -1
+            vResultadoActual(1) = -1
+            Return vResultadoActual
         Finally
             cnn.Close()
             cnn.Dispose()
             ser.Cerrar(cnn)
         End Try
         '--
-        pp(0) = CodVentas
-        pp(1) = NumVentas
-        Return pp
+        vResultadoActual(0) = CodVentas
+        vResultadoActual(1) = NumVentas
+        Return vResultadoActual
     End Function
 
     Public Function NuevaVenta(ByVal codigo_empresa As Long) As Long
@@ -782,9 +782,6 @@ Public Class LibroVenta
 
         Try
             For i = 0 To detalleMIVA.Rows.Count - 1
-                Importe = 0
-                Impuesto = 0
-
                 Importe = CStr(detalleMIVA.Rows(i).Item("Importe"))
                 Impuesto = CStr(detalleMIVA.Rows(i).Item("Impuesto"))
 
@@ -824,9 +821,6 @@ Public Class LibroVenta
             cmd.ExecuteNonQuery()
 
             For i = 0 To detalleMIVA.Rows.Count - 1
-                Importe = 0
-                Impuesto = 0
-
                 Importe = CStr(detalleMIVA.Rows(i).Item("Importe"))
                 Impuesto = CStr(detalleMIVA.Rows(i).Item("Impuesto"))
 
@@ -959,7 +953,7 @@ Public Class LibroVenta
                              ByVal detalle_tabla_iva As DataTable _
                              ) As String()
 
-        Dim pp(1) As String
+        Dim vResultadoActual(1) As String
         '--
         cnn = New SqlConnection
         cnn = ser.Abrir
@@ -1157,12 +1151,12 @@ Public Class LibroVenta
                 myTrans.Commit()
             Else
                 myTrans.Rollback("LibroVentasInsertarMIVA")
-                pp(0) = -1 : pp(1) = -1 : Return pp
+                vResultadoActual(0) = -1 : vResultadoActual(1) = -1 : Return vResultadoActual
             End If
 
         Catch ex As Exception
-            pp(0) = -1
-            pp(1) = -1
+            vResultadoActual(0) = -1
+            vResultadoActual(1) = -1
 
             Try
                 myTrans.Rollback("LibroVentasInsertarMIVA")
@@ -1170,22 +1164,22 @@ Public Class LibroVenta
             Catch ex2 As SqlException
                 If myTrans.Connection IsNot Nothing Then
 
-                    Return pp
+                    Return vResultadoActual
 
                 End If
             End Try
 
             MsgBox(ex.Message)
-            Return pp
+            Return vResultadoActual
 
         Finally
             ' cierra la conexión, se ejecute o no un catch
             cnn.Close()
         End Try
-        pp(0) = CodVentas
-        pp(1) = NumVentas
+        vResultadoActual(0) = CodVentas
+        vResultadoActual(1) = NumVentas
 
-        Return pp
+        Return vResultadoActual
 
     End Function
 
@@ -1218,7 +1212,7 @@ Public Class LibroVenta
                             ByVal detalle_tabla_iva As DataTable _
                              ) As Boolean
 
-        Dim pp(1) As String
+        Dim vResultadoActual(1) As String
         '--
         cnn = New SqlConnection
         cnn = ser.Abrir
