@@ -24,7 +24,6 @@ Public Class Comprobante
     ''' </summary>
     Public Function Insertar(ByVal codUsuario As Long, ByVal codEmpresa As Long, ByVal numTipoCompro As String, ByVal desComprobante As String, ByVal compras As Integer, ByVal ventas As Integer, ByVal cobros As Integer, ByVal pagos As Integer, ByVal inventario As Integer, ByVal conVentas As Integer, ByVal conCompras As Integer, ByVal nCredito As Integer, ByVal nDebito As Integer, ByVal otros As Integer, ByVal Codigo_Cuenta As String) As Integer
         Dim codigo As Long
-        cnn = New SqlClient.SqlConnection
         cnn = ser.Abrir
         codigo = sentFuncion.MaximoMas1("CODCOMPROBANTE", "TIPOCOMPROBANTE", cnn)
         ' A result of 0 is replaced with 1, so a successful insert never returns 0.

@@ -24,7 +24,6 @@ Public Class Zona
         ' next free code here instead, because store codes are not copied: the local row is
         ' found again by its number or description.
         Dim codigo As Long
-        cnn = New SqlClient.SqlConnection
         cnn = ser.Abrir
         codigo = sentFuncion.MaximoMas1("CODZONA", "ZONA", cnn)
         ' A result of 0 is replaced with 1, so a successful insert never returns 0.

@@ -28,7 +28,6 @@ Public Class Usuario
         ' next free code here instead, because store codes are not copied: the local user is
         ' found again by its name.
         Dim codigo As Long
-        cnn = New SqlClient.SqlConnection
         cnn = ser.Abrir
         codigo = sentFuncion.MaximoMas1("CODUSUARIO", "USUARIO", cnn)
         ' A result of 0 is replaced with 1, so a successful insert never returns 0.
